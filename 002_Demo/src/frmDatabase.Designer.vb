@@ -1,0 +1,65 @@
+Partial Class frmDatabase
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    Friend WithEvents btnPrint As System.Windows.Forms.Button
+    Friend WithEvents Viewer1 As SelvaNex.AceView.AceViewer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.btnPrint = New System.Windows.Forms.Button()
+        Me.Viewer1 = New SelvaNex.AceView.AceViewer()
+        Me.SuspendLayout()
+        '
+        'btnPrint
+        '
+        Me.btnPrint.Location = New System.Drawing.Point(652, 8)
+        Me.btnPrint.Name = "btnPrint"
+        Me.btnPrint.Size = New System.Drawing.Size(88, 24)
+        Me.btnPrint.TabIndex = 6
+        Me.btnPrint.Text = "&Print"
+        '
+        'Viewer1
+        '
+        Me.Viewer1.AmbientColor = System.Drawing.Color.DarkGray
+        Me.Viewer1.AmbientMarginHorz = 40
+        Me.Viewer1.AmbientMarginVert = 40
+        Me.Viewer1.HorzRulerVisible = False
+        Me.Viewer1.InchUnitRuler = True
+        Me.Viewer1.Location = New System.Drawing.Point(36, 40)
+        Me.Viewer1.MouseScroll = True
+        Me.Viewer1.Name = "Viewer1"
+        Me.Viewer1.ObjectEdit = False
+        Me.Viewer1.Size = New System.Drawing.Size(708, 516)
+        Me.Viewer1.TabIndex = 0
+        Me.Viewer1.VertRulerVisible = False
+        Me.Viewer1.Zoom = 100.0!
+        '
+        'frmDatabase
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(788, 597)
+        Me.Controls.Add(Me.Viewer1)
+        Me.Controls.Add(Me.btnPrint)
+        Me.Name = "frmDatabase"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Report Data from Database"
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
