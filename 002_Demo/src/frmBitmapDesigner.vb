@@ -72,7 +72,7 @@ Public Class frmBitmapDesigner
         ' index is 0, Choose returns Nothing, and objecttype becomes 0.
         Dim index As Double = lstObject.SelectedIndex + 1
         ' The order here must match the order of the items added in frmDesigner_Load.
-        Dim objecttype As Integer = Choose(index, CObject.Types.TypeLabel, CObject.Types.TypeText, CObject.Types.TypeTable, CObject.Types.TypeImage, CObject.Types.TypeHorzLine, CObject.Types.TypeVertLine, CObject.Types.TypeRectangle, CObject.Types.TypeEllipse, CObject.Types.TypeCustom)
+        Dim objecttype As Integer = Choose(index, CObject.Types.[String], CObject.Types.Text, CObject.Types.Table, CObject.Types.Image, CObject.Types.HorzLine, CObject.Types.VertLine, CObject.Types.Rectangle, CObject.Types.Ellipse, CObject.Types.Custom)
         Designer1.StartDragDrop(objecttype)
         lstObject.Enabled = True
     End Sub
@@ -299,7 +299,7 @@ Public Class frmBitmapDesigner
         ' mouse itself.
         If Viewer1.ObjectEdit Then Return
         Select Case mouseEventType
-            Case AceViewer.MouseEvents.MouseMove
+            Case AceViewer.MouseEvents.Move
                 Dim index As Integer = Viewer1.GetObjectIndexFromPoint(e.X, e.Y)
                 ' A negative index means there is no object under the point.
                 If index >= 0 Then
@@ -307,7 +307,7 @@ Public Class frmBitmapDesigner
                 Else
                     Cursor = Cursors.Default
                 End If
-            Case AceViewer.MouseEvents.MouseClick
+            Case AceViewer.MouseEvents.Click
                 Dim index As Integer = Viewer1.GetObjectIndexFromPoint(e.X, e.Y)
                 If index >= 0 Then
                     MsgBox("Click on object: " + Document1.GetObjectName(index))

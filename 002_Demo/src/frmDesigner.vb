@@ -78,15 +78,15 @@ Partial Public Class frmDesigner
 		' The order of these choices must match the order of the items added to lstObject in Load,
 		' or a dragged item creates the wrong object type.
 		Type = Choose(Index, _
-			CObject.Types.ReportString, _
-			CObject.Types.ReportText, _
-			CObject.Types.ReportTable, _
-			CObject.Types.ReportImage, _
-			CObject.Types.ReportHorzLine, _
-			CObject.Types.ReportVertLine, _
-			CObject.Types.ReportRectangle, _
-			CObject.Types.ReportEllipse, _
-			CObject.Types.ReportCustom)
+			CObject.Types.[String], _
+			CObject.Types.Text, _
+			CObject.Types.Table, _
+			CObject.Types.Image, _
+			CObject.Types.HorzLine, _
+			CObject.Types.VertLine, _
+			CObject.Types.Rectangle, _
+			CObject.Types.Ellipse, _
+			CObject.Types.Custom)
 
 		Designer1.StartDragDrop(Type)
 

@@ -60,7 +60,7 @@ Public Class frmMultiPageParagraph
 
         ' The block was drawn with PageAdvance=1 and can run over several pages; the closing
         ' string goes at the y returned here.
-        y = Document1.PageAdvance(myObj)
+        y = PageAdvance(Document1, myObj)
 
         myObj = Document1.DrawString(INCH, y, "End of Text Block", "FontSize=16;TextColor=RGB(0,0,255)")
 

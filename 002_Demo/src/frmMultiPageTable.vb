@@ -137,7 +137,7 @@ Public Class frmMultiPageTable
         ' draw table
         obj = doc.DrawTable(x, y, TextTable, tableProperties, textDefaultProperties)
         ' The table was drawn with PageAdvance=1, so the end string goes at the y returned here.
-        y = Document1.PageAdvance(obj)
+        y = PageAdvance(Document1, obj)
         ' draw end
         obj = doc.DrawString(x, y, "End of Table", "FontSize=16;TextColor=RGB(0,0,255)")
 

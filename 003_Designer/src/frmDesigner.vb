@@ -52,7 +52,7 @@ Public Class frmDesigner
     ''' </summary>
     Private Function GetDesignerPath(ByVal path As String) As String
         For c As Integer = 1 To 1
-            Dim i As Integer = path.LastIndexOf("\")
+            Dim i As Integer = path.LastIndexOf(System.IO.Path.DirectorySeparatorChar)
             path = path.Substring(0, i)
         Next
         Return path
@@ -146,7 +146,7 @@ Public Class frmDesigner
         Dim nType As Integer = lstObject.SelectedIndex + 1
 
         'Map the item index + 1 to an object type
-        nType = CInt(Choose(nType, CObject.Types.Text, CObject.Types.SolidTextBkColor, CObject.Types.Table, CObject.Types.Picture, CObject.Types.HorzLine, CObject.Types.VertLine, CObject.Types.Rectangle, CObject.Types.Ellipse, CObject.Types.Custom))
+        nType = CInt(Choose(nType, CObject.Types.[String], CObject.Types.Text, CObject.Types.Table, CObject.Types.Image, CObject.Types.HorzLine, CObject.Types.VertLine, CObject.Types.Rectangle, CObject.Types.Ellipse, CObject.Types.Custom))
         ' The name is taken before the image dialog; if that dialog is cancelled, the name is
         ' simply not used.
         Dim strObjName As String = GetUniqueObjectName(Document1, nType)
@@ -159,8 +159,8 @@ Public Class frmDesigner
         Dim strAttr As String = "FontSize=10; FontBold=0; PenColor=RGB(0,0,0)"
 
         Select Case nType
-            Case CObject.Types.Text : strText = "Your string here"
-            Case CObject.Types.SolidTextBkColor : strText = "Your text here"
+            Case CObject.Types.[String] : strText = "Your string here"
+            Case CObject.Types.Text : strText = "Your text here"
             Case CObject.Types.Table
                 strText = "Header1|Header2|Header3;col1|col2|col3"
                 ' One width per column: three values for the three cells in each ;-separated
@@ -169,7 +169,7 @@ Public Class frmDesigner
                 ' This replaces the default font and pen attributes rather than adding to
                 ' them.
                 strAttr = "BorderOn=true"
-            Case CObject.Types.Picture
+            Case CObject.Types.Image
                 w = 200 : h = 200
                 ' Cancelling the file dialog leaves the page unchanged.
                 Dim fname As String = GetFileFromDialog(IMAGE_FILTER, True)
@@ -204,10 +204,10 @@ Public Class frmDesigner
         'table object name: tbl< number >
         Dim strPrefix As String
         Select Case nType
-            Case CObject.Types.Text : strPrefix = "str"
-            Case CObject.Types.SolidTextBkColor : strPrefix = "txt"
+            Case CObject.Types.[String] : strPrefix = "str"
+            Case CObject.Types.Text : strPrefix = "txt"
             Case CObject.Types.Table : strPrefix = "tbl"
-            Case CObject.Types.Picture : strPrefix = "pic"
+            Case CObject.Types.Image : strPrefix = "pic"
             Case CObject.Types.HorzLine : strPrefix = "hln"
             Case CObject.Types.VertLine : strPrefix = "vln"
             Case CObject.Types.Rectangle : strPrefix = "rct"
@@ -699,7 +699,7 @@ Public Class frmDesigner
             ' FileName is built from the object name; the image bytes are attached below
             ' through the Buffer property.
             Dim strAttr As String = "FileName=" + strObj + ".jpg"
-            Dim [cObj] As CObject = Document1.NewObject(strObj, CObject.Types.Picture, 100, 100, 200, 100, strAttr, "", "")
+            Dim [cObj] As CObject = Document1.NewObject(strObj, CObject.Types.Image, 100, 100, 200, 100, strAttr, "", "")
 
             Dim ms As New MemoryStream
             BMP.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
@@ -728,7 +728,7 @@ Public Class frmDesigner
         Else
             dlg.optCM.Checked = True
         End If
-        If Document1.Orientation = CObject.Orientations.Portrait Then
+        If Document1.Orientation = PageOrientationEnum.Portrait Then
             dlg.optPortrait.Checked = True
         Else
             dlg.optLandscape.Checked = True
@@ -745,9 +745,9 @@ Public Class frmDesigner
             ' with Document1.Unit.
             Viewer1.InchUnitRuler = dlg.optInch.Checked
             If dlg.optPortrait.Checked Then
-                Document1.Orientation = CObject.Orientations.Portrait
+                Document1.Orientation = PageOrientationEnum.Portrait
             Else
-                Document1.Orientation = CObject.Orientations.Landscape
+                Document1.Orientation = PageOrientationEnum.Landscape
             End If
             Viewer1.Preview()
         End If

@@ -144,10 +144,10 @@ Public Class frmEdit
         ' OK writes the edited values straight into the object passed to SetObject and marks it
         ' dirty.
         m_bDirty = True
-        m_obj.X() = CDbl(txtX.Text)
-        m_obj.Y() = CDbl(txtY.Text)
-        m_obj.W() = CDbl(txtW.Text)
-        m_obj.H() = CDbl(txtH.Text)
+        m_obj.X = CDbl(txtX.Text)
+        m_obj.Y = CDbl(txtY.Text)
+        m_obj.W = CDbl(txtW.Text)
+        m_obj.H = CDbl(txtH.Text)
         m_obj.Data = txtData.Text
         m_obj.Format = txtFormat.Text
         m_obj.Attrib = txtAttributes.Text

@@ -204,7 +204,7 @@ Public Class Designer
                 parameters = "Header1|Header2|Header3;col1|col2|col3"
                 prop = "TableFormat=100|200|100"
                 style = "BorderOn=true"
-            Case SelvaNex.AceView.CObject.Types.Picture
+            Case SelvaNex.AceView.CObject.Types.Image
                 w = 200
                 h = 200
 
@@ -249,7 +249,7 @@ Public Class Designer
                 name = "txt"
             Case SelvaNex.AceView.CObject.Types.Table
                 name = "tbl"
-            Case SelvaNex.AceView.CObject.Types.Picture
+            Case SelvaNex.AceView.CObject.Types.Image
                 name = "pic"
             Case SelvaNex.AceView.CObject.Types.HorzLine
                 name = "hln"
@@ -757,7 +757,7 @@ Public Class Designer
         Select Case CType(mouseEventType, SelvaNex.AceView.AceViewer.MouseEvents)
 
             'Bring up Edit dialog on DoubleClick
-            Case SelvaNex.AceView.AceViewer.MouseEvents.mDoubleClick
+            Case SelvaNex.AceView.AceViewer.MouseEvents.DoubleClick
 
                 Dim selected() As String = Viewer1.GetSelectedObjects()
                 If (selected.Length <> 1) Then Return
@@ -811,10 +811,10 @@ Public Class Designer
 
             ' The bitmap is re-encoded as JPEG in memory and placed at (100,100), size 200 x 100.
             Dim bmp As Bitmap = CType(idata.GetData(DataFormats.Bitmap), Bitmap)
-            Dim name As String = GetUniqueObjectName(Document1, SelvaNex.AceView.CObject.Types.Picture)
+            Dim name As String = GetUniqueObjectName(Document1, SelvaNex.AceView.CObject.Types.Image)
             Dim parameters As String = "FileName=" & name & ".jpg"
 
-            Dim _object As SelvaNex.AceView.CObject = Document1.NewObject(name, SelvaNex.AceView.CObject.Types.Picture, 100, 100, 200, 100, parameters, "", "")
+            Dim _object As SelvaNex.AceView.CObject = Document1.NewObject(name, SelvaNex.AceView.CObject.Types.Image, 100, 100, 200, 100, parameters, "", "")
 
             Dim memStream As New MemoryStream()
             bmp.Save(memStream, System.Drawing.Imaging.ImageFormat.Jpeg)

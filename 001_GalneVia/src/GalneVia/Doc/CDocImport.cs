@@ -3,7 +3,6 @@ using System.Collections.Specialized;
 using System.Drawing;
 using SelvaNex;
 using SelvaNex.AceView;
-using GalneVia.Driver;
 using Generic.Util;
 using GalneVia.Util;
 using GalneVia.OM;

@@ -1,7 +1,7 @@
 using System;
 using System.IO;
 using Generic.Util;
-using CCD = GalneVia.CCD;
+using CCD = GalneVia.Doc.CCD;
 using CPage = SelvaNex.AceView.CPage;
 using Document = SelvaNex.AceView.Document;
 using CObject = SelvaNex.AceView.CObject;

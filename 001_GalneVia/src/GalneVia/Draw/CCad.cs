@@ -114,11 +114,11 @@ namespace GalneVia.Draw
                 // RefX1/RefY1 hold the shape's minimum corner and ObjX1/ObjY1 hold the target
                 // position; GetPolygonDoubleArray uses them to map that corner onto (x, y).
                 newAttrib = newAttrib +
-                    "ObjectScaleX=" + scalex + "secProp" +
-                    "ObjectScaleY=" + scaley + "secProp" +
-                    "RefX1=" + rect[0] + "secProp" +
-                    "RefY1=" + rect[1] + "secProp" +
-                    "ObjX1=" + x + "secProp" +
+                    "ObjectScaleX=" + scalex + ";" +
+                    "ObjectScaleY=" + scaley + ";" +
+                    "RefX1=" + rect[0] + ";" +
+                    "RefY1=" + rect[1] + ";" +
+                    "ObjX1=" + x + ";" +
                     "ObjY1=" + y;
                 subObjectAttrib = GalneVia.Util.CStringUtil.MergeAttrib(subObjectAttrib, newAttrib);
             }

@@ -1,5 +1,4 @@
 using System.Drawing;
-using SelvaNex.Generic;
 using SelvaNex.AceView;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
@@ -114,8 +113,8 @@ namespace GalneVia.Draw
 
 				case Document.ALIGN_CENTER:
 					format.Alignment = StringAlignment.Center;
-					// draw in the middle
-					g.DrawString(ls, font, drawBrush2, (float)(x + ((ml + mr) / 2)), ty, format);
+					// draw in the middle of the box between the side margins
+					g.DrawString(ls, font, drawBrush2, (float)(x + (ml + w - mr) / 2), ty, format);
 					break;
 
 				case Document.ALIGN_RIGHT:

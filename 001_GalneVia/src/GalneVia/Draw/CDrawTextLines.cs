@@ -3,9 +3,7 @@ using System.Drawing.Imaging;
 using System.Drawing.Text;
 using System.Collections.Specialized;
 
-using SelvaNex.Generic;
 using SelvaNex.AceView;
-using Generic = SelvaNex.Generic;
 using System.Windows.Forms;
 
 namespace GalneVia.Draw

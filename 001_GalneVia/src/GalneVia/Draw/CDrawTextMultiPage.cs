@@ -1,5 +1,4 @@
 using SelvaNex.AceView;
-using Generic = SelvaNex.Generic;
 
 namespace GalneVia.Draw
 {

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using System.Drawing;
 
-using Generic = SelvaNex.Generic;
 using GalneVia.Util;
 using GalneVia.OM;
 using SelvaNex.AceView;

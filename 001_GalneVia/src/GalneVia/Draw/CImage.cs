@@ -3,10 +3,8 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using SelvaNex.AceView;
-using SelvaNex.Generic;
 using GalneVia.Util;
 
-using Generic = SelvaNex.Generic;
 
 namespace GalneVia.Draw
 {

@@ -2,7 +2,6 @@ using System;
 using System.Drawing;
 using System.Collections.Specialized;
 
-using Generic = SelvaNex.Generic;
 using GalneVia.Util;
 
 namespace GalneVia.Draw

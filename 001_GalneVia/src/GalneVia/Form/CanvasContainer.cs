@@ -591,4 +591,17 @@ namespace GalneVia.Form
 				e.Graphics.DrawImage(m_bmpVertRuler, 0, 0);
 		}
 	}
+
+	/// <summary>
+	/// Mouse event codes CanvasContainer.MouseEvent receives: the CMessage.MouseEventType numbers,
+	/// and ENTER a number no other event has.
+	/// </summary>
+	internal static class CanvasMouseEvents
+	{
+		public const int CANVAS_MOUSE_MOVE = VC.MOUSE_MOVE;
+		public const int CANVAS_MOUSE_DOWN = VC.MOUSE_DOWN;
+		public const int CANVAS_MOUSE_UP = VC.MOUSE_UP;
+		public const int CANVAS_MOUSE_WHEEL = VC.MOUSE_WHEEL;
+		public const int CANVAS_MOUSE_ENTER = 7;
+	}
 }

@@ -14,7 +14,7 @@ namespace GalneVia.OM
     {
         const string CObjectMaster_Namespace= "GalneVia.OM.CObjectMaster";
         const string CObject_Namespace= "SelvaNex.AceView.CObject";
-        const string CPage_Namespace= "GalneVia.Doc.CPage";
+        const string CPage_Namespace= "SelvaNex.AceView.CPage";
 
 
         private Hashtable m_map;

@@ -557,6 +557,25 @@ namespace GalneVia.Util
 
 			return StringArrayToPoints(strArray);
 		}
+		public static PointF[] StringArrayToPoints(string[] strArray)
+		{
+			return DoubleArrayToPointArray(StringArrayToDoubleArray(strArray));
+		}
+		/// <summary>
+		/// Pairs x,y values into points. A null, empty or odd-length array gives null.
+		/// </summary>
+		public static PointF[] DoubleArrayToPointArray(double[] p)
+		{
+			if(p == null || p.Length == 0 || p.Length % 2 != 0)	return null;
+
+			int n = p.Length/2;
+
+			PointF[] points = new PointF[n];
+			for(int i=0;i<n;i++)
+			{	points[i] = new PointF((float)p[2*i], (float)p[2*i+1]);
+			}
+			return points;
+		}
 		/**
 		 * <summary>
 		 * This function takes in an string value reads it and converts it to a double, if the 

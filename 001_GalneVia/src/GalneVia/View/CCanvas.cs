@@ -381,14 +381,14 @@ namespace GalneVia.View
 				Rectangle rect = (Rectangle)arrRectList[0];
 
 				//refine rect
-				CObject obj = GetObjectByTracker();
+				CObject obj = GetObject((int)arrTagList[0]);
 				if (obj != null)
 				{
-					if (obj.Type == CObject.HLine)
+					if (obj.Type == CObject.HORZLINE)
 					{
 						rect.Height = 0;
 					}
-					if (obj.Type == CObject.VLine)
+					if (obj.Type == CObject.VERTLINE)
 					{
 						rect.Width = 0;
 					}
@@ -794,15 +794,15 @@ namespace GalneVia.View
 			}
 			else if (obj.Type == CObject.AbsolutePageNo ||
 				obj.Type == CObject.Barcode2D ||
-				obj.Type == CObject.Picture)
+				obj.Type == CObject.IMAGE)
 			{
 				handleMask = 271/*hardcording*/;
 			}
-			else if (obj.Type == CObject.HLine)
+			else if (obj.Type == CObject.HORZLINE)
 			{
 				handleMask = m_tracker.MakeHandleMask(0,0,0,0,0,1, 0, 1,1);
 			}
-			else if (obj.Type == CObject.VLine)
+			else if (obj.Type == CObject.VERTLINE)
 			{
 				handleMask = m_tracker.MakeHandleMask(0,0,0,0,1,0, 1, 0,1);
 			}
@@ -839,11 +839,11 @@ namespace GalneVia.View
 			{
 				if (singleObj != null)
 				{
-					if (singleObj.Type == CObject.HLine) 
+					if (singleObj.Type == CObject.HORZLINE) 
 					{
 						rect.Height = 0;
 					}
-					if (singleObj.Type == CObject.VLine) 
+					if (singleObj.Type == CObject.VERTLINE) 
 					{
 						rect.Width = 0;
 					}
@@ -863,11 +863,11 @@ namespace GalneVia.View
 					//correct XY only...
 					if (singleObj != null)
 					{
-						if (singleObj.Type == CObject.HLine) 
+						if (singleObj.Type == CObject.HORZLINE) 
 						{
 							rect.Height = 0;
 						}
-						if (singleObj.Type == CObject.VLine) 
+						if (singleObj.Type == CObject.VERTLINE) 
 						{
 							rect.Width = 0;
 						}

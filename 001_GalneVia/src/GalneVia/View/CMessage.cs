@@ -11,6 +11,20 @@ namespace GalneVia.View
 		public delegate void MouseEventHandler(object sender, int mouseEventType, MouseEventArgs e);
 		public delegate void DragDropMouseUpEvent (bool insidePage,double xp, double yp, double xc, double yc);
 
+		/// <summary>
+		/// Mouse event codes passed as int to CanvasContainer.MouseEvent; they equal
+		/// AceViewer.MouseEvents, which the handlers compare them with.
+		/// </summary>
+		public static class MouseEventType
+		{
+			public const int MouseMove = VC.MOUSE_MOVE;
+			public const int MouseDown = VC.MOUSE_DOWN;
+			public const int MouseUp = VC.MOUSE_UP;
+			public const int MouseWheel = VC.MOUSE_WHEEL;
+			public const int Click = VC.MOUSE_CLICK;
+			public const int DoubleClick = VC.MOUSE_DOUBLECLICK;
+		}
+
 		public event DragDropMouseUpEvent DragDropMouseUp;
 		public event MouseEventHandler MouseEvent;
 

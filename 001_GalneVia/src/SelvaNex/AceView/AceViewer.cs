@@ -3,7 +3,6 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using GalneVia.Form;
-using GalneVia.Graphic;
 
 namespace SelvaNex.AceView
 {

@@ -32,6 +32,10 @@ namespace SelvaNex.AceView
 		internal const int META = 52;
 		internal const int SCRIPT = 53;
 		internal const int CUSTOM = 100;
+		// Designer-only types, not in Types: the canvas gives them their own handle masks.
+		internal const int BarCode = 30;
+		internal const int Barcode2D = 31;
+		internal const int AbsolutePageNo = 40;
 		
 		public enum Types
 		{
