@@ -191,7 +191,7 @@ namespace GalneVia.Draw
 			fileName = CStringUtil.GetAttribValue(obj.Data, "FileName");
 			if (File.Exists(fileName))
 			{
-				image = new Bitmap(fileName);
+				image = new Bitmap(new MemoryStream(File.ReadAllBytes(fileName)));
 				return image;
 
 			}
@@ -204,7 +204,7 @@ namespace GalneVia.Draw
 			fileName = tmpName + @"\" + fileName;
 			if (File.Exists(fileName))
 			{
-				image = new Bitmap(fileName);
+				image = new Bitmap(new MemoryStream(File.ReadAllBytes(fileName)));
 				return image;
 
 			}

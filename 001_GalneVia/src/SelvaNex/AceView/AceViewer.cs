@@ -43,10 +43,11 @@ namespace SelvaNex.AceView
 			this.AutoScrollMargin = new Size( 0, 0 );
 			this.AutoScrollMinSize = new Size( 0, 0 );
 
-            // A new bitmap carries the screen's horizontal DPI, which is rounded and later stored
-            // on each document as its screen unit.
+            // A new bitmap's Graphics carries the screen's horizontal DPI (Mono leaves the bitmap's
+            // own resolution at 0), which is rounded and later stored on each document as its
+            // screen unit.
             Bitmap testBitmap = new Bitmap(100, 100);
-            m_screenResolution = Generic.Util.CString.RoundToInteger(testBitmap.HorizontalResolution);
+            m_screenResolution = Generic.Util.CString.RoundToInteger(Graphics.FromImage(testBitmap).DpiX);
 
 			m_clsApp = new GalneVia.View.CAppView();
 			m_clsMessage = m_clsApp.GetMessageClass();
