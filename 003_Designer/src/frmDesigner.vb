@@ -48,7 +48,7 @@ Public Class frmDesigner
 
     ''' <summary>
     ''' Removes the last path segment once, e.g. "a\b\bin" gives "a\b". The path needs at least
-    ''' one backslash, since Substring rejects a length of -1.
+    ''' one directory separator, since Substring rejects a length of -1.
     ''' </summary>
     Private Function GetDesignerPath(ByVal path As String) As String
         For c As Integer = 1 To 1
