@@ -72,20 +72,12 @@ namespace GalneVia.Doc
 		}
 
 		/// <summary>
-		/// Like OMAddKeywords, but through SetKeywordValue, over the keywords already there.
+		/// The pairs set over the keywords already there, which AddKeyword does.
 		/// </summary>
 		public static void OMSetKeywords( CObjectMaster om, string objName, string secName,
 		                                  string attrib, string token1, string token2 )
 		{
-			StringCollection nameList = new StringCollection();
-			StringCollection valueList = new StringCollection();
-			CStringUtil.GetAttribList( attrib, token1, token2, nameList, valueList );
-
-			for ( int i = 0; i < nameList.Count; i++ ) {
-				if ( nameList[i] != "" ) {
-					om.SetKeywordValue( objName, secName, nameList[i], valueList[i] );
-				}
-			}
+			OMAddKeywords( om, objName, secName, attrib, token1, token2 );
 		}
 
 		/// <summary>
