@@ -42,6 +42,12 @@ Public Class CPrint
     Private Shared Sub pd_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles pd.PrintPage
         Dim offsetX, offsetY As Double
         GetPrinterOffset(e.Graphics, offsetX, offsetY)
+        ' Mono hands every page the same Graphics, the last page's transform still on it.
+        e.Graphics.ResetTransform()
+        ' A unit stays a hundredth of an inch, as points scaled by 0.72: libgdiplus (Mono) sizes
+        ' printed text as if the page unit were points whatever it is.
+        e.Graphics.PageUnit = GraphicsUnit.Point
+        e.Graphics.ScaleTransform(0.72F, 0.72F)
         m_document.PrintPage(e.Graphics, m_currentPrintPageIndex, False, offsetX, offsetY)
         m_currentPrintPageIndex += 1
         ' ToPage is one-based, so with ToPage 5 printing stops after index 4.

@@ -303,6 +303,7 @@ Public Class frmDesigner
         End If
 
         Document1.PageIndex = 0
+        UpdatePageCombox(0)
         Viewer1.Preview()
         Me.Cursor = Cursors.Default
     End Sub
@@ -342,9 +343,9 @@ Public Class frmDesigner
 
     Private Sub UpdateFileName(ByVal filename As String)
         m_strReportFile = filename
-        Dim index As Integer = filename.LastIndexOf("\")
-        ' Takes the part after the last backslash, e.g. "dir\report.avd" gives "report.avd".
-        ' With no backslash, LastIndexOf returns -1 and the whole name is kept.
+        Dim index As Integer = filename.LastIndexOf(System.IO.Path.DirectorySeparatorChar)
+        ' Takes the part after the last directory separator, e.g. "dir\report.avd" gives
+        ' "report.avd". With no separator, LastIndexOf returns -1 and the whole name is kept.
         Dim strShortName As String = filename.Substring(index + 1, filename.Length - (index + 1))
         Me.Text = PROGRAM_NAME + " - " + strShortName
     End Sub
@@ -691,8 +692,9 @@ Public Class frmDesigner
 
         'Get the image from the clipboard
         Dim data As IDataObject = Clipboard.GetDataObject()
-        ' Only bitmap data is accepted; any other clipboard content gets the message below.
-        If data.GetDataPresent(DataFormats.Bitmap) Then
+        ' Only bitmap data is accepted; other content, or an empty clipboard (Nothing on Mono),
+        ' gets the message below.
+        If data IsNot Nothing AndAlso data.GetDataPresent(DataFormats.Bitmap) Then
             Dim BMP As Bitmap = CType(data.GetData(DataFormats.Bitmap), Bitmap)
             'Get the object name
             Dim strObj As String = GetUniqueObjectName(Document1, 15)

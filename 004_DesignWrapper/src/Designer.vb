@@ -368,6 +368,7 @@ Public Class Designer
         End If
 
         Document1.PageIndex = 0
+        UpdatePageCombox(0)
         Viewer1.Preview()
         Cursor = Cursors.Default
 
@@ -416,12 +417,12 @@ Public Class Designer
     End Sub
 
     ''' <summary>
-    ''' Keeps the full path for FileSave but reports only the part after the last backslash.
-    ''' "reports\a.avd" gives "a.avd", and a name without a backslash is passed whole.
+    ''' Keeps the full path for FileSave but reports only the part after the last directory
+    ''' separator. "reports\a.avd" gives "a.avd", and a name without one is passed whole.
     ''' </summary>
     Private Sub UpdateFileName(ByVal filename As String)
         m_strReportFile = filename
-        Dim lastSlash As Integer = filename.LastIndexOf("\")
+        Dim lastSlash As Integer = filename.LastIndexOf(System.IO.Path.DirectorySeparatorChar)
         Dim lastSlashExclude As String = filename.Substring(lastSlash + 1, filename.Length - _
         (lastSlash + 1))
 
@@ -807,7 +808,7 @@ Public Class Designer
     Public Sub EditPasteClipboardImage()
 
         Dim idata As IDataObject = Clipboard.GetDataObject()
-        If (idata.GetDataPresent(DataFormats.Bitmap)) Then
+        If (idata IsNot Nothing AndAlso idata.GetDataPresent(DataFormats.Bitmap)) Then
 
             ' The bitmap is re-encoded as JPEG in memory and placed at (100,100), size 200 x 100.
             Dim bmp As Bitmap = CType(idata.GetData(DataFormats.Bitmap), Bitmap)

@@ -74,9 +74,7 @@ namespace GalneVia.Draw
 			{
 				lineString = lineList[lineIndex];
 
-				// Only lines after index 0 move down, so on a later page a starting index above 0
-				// puts the first line one line step below startY.
-				if (lineIndex > 0)
+				if (lineIndex > startLineIndex)
 				{
 					currentY += (float)(linespace * textH);
 				}

@@ -68,7 +68,7 @@ namespace GalneVia.Draw
 
 			// Update the pageCount
 			obj.SetProperty("PageCount", pageCount);
-			obj.SetProperty("EndY", currentY + lineheight + mb);
+			obj.SetProperty("EndY", currentY + mb);
 
 			return pageCount;
 		}

@@ -286,7 +286,7 @@ namespace GalneVia.View
 				obj.Y += offset;
 				m_document.UpdateObject (obj);
 
-				m_document.AddObject (obj);
+				m_document.AddObject (obj.Clone());
 
 				ccPasteName.Add(name);
 			}
