@@ -303,9 +303,9 @@ Public Class frmBitmapDesigner
                 Dim index As Integer = Viewer1.GetObjectIndexFromPoint(e.X, e.Y)
                 ' A negative index means there is no object under the point.
                 If index >= 0 Then
-                    Cursor = Cursors.Hand
+                    sender.Cursor = Cursors.Hand
                 Else
-                    Cursor = Cursors.Default
+                    sender.Cursor = Cursors.Default
                 End If
             Case AceViewer.MouseEvents.Click
                 Dim index As Integer = Viewer1.GetObjectIndexFromPoint(e.X, e.Y)
@@ -319,9 +319,10 @@ Public Class frmBitmapDesigner
     Private Sub btnSaveBitmap_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveBitmap.Click
         Dim bmp1 As System.Drawing.Bitmap = Document1.GetPageBitmap(CInt(Document1.PageWidth))
 
-        Dim fileName As String = Application.StartupPath + "\..\bitmap1.bmp"
+        Dim fileName As String = System.IO.Path.Combine(Application.StartupPath, "..", "bitmap1.bmp")
         ' The file sits in the folder above the startup path. Each save overwrites the same
-        ' bitmap1.bmp.
+        ' bitmap1.bmp. Bitmap.Save gets the name as it is, so it is built with the machine's
+        ' directory separator.
         bmp1.Save(fileName, System.Drawing.Imaging.ImageFormat.Bmp)
         MsgBox("Bitmap saved to: " + fileName)
     End Sub

@@ -17,22 +17,28 @@ namespace GalneVia.Draw
         }
 
         /// <summary>
-        /// The area inside the margins. Orientation 1 (landscape) swaps the page's width and height
-        /// before the margins are taken off; in PixelMode the page has no margins. For example, an
-        /// 850 x 1100 page with margins of 50 gives 750 x 1000, or 1000 x 750 in landscape.
+        /// The page's size; Orientation 1 (landscape) swaps its width and height.
+        /// </summary>
+        public void GetPageSize(string pageAttrib, out double width, out double height)
+        {
+            width = DocUtil.GetAttribDouble2(pageAttrib, "PageWidth", m_document.PageWidth);
+            height = DocUtil.GetAttribDouble2(pageAttrib, "PageHeight", m_document.PageHeight);
+            if (DocUtil.GetAttribInt2(pageAttrib, "Orientation", m_document.Orientation) == 1)
+            {
+                double tmp = width;
+                width = height;
+                height = tmp;
+            }
+        }
+
+        /// <summary>
+        /// The area inside the margins, taken off the page's size; in PixelMode the page has no
+        /// margins. For example, an 850 x 1100 page with margins of 50 gives 750 x 1000, or
+        /// 1000 x 750 in landscape.
         /// </summary>
         public void GetEffectivePageSize(string pageAttrib, out double width, out double height)
         {
-            double pageWidth = DocUtil.GetAttribDouble2(pageAttrib, "PageWidth", m_document.PageWidth);
-            double pageHeight = DocUtil.GetAttribDouble2(pageAttrib, "PageHeight", m_document.PageHeight);
-            if (DocUtil.GetAttribInt2(pageAttrib, "Orientation", m_document.Orientation) == 1)
-            {
-                double tmp = pageWidth;
-                pageWidth = pageHeight;
-                pageHeight = tmp;
-            }
-            width = pageWidth;
-            height = pageHeight;
+            GetPageSize(pageAttrib, out width, out height);
             if (m_document.PixelMode) return;
 
             width -= DocUtil.GetAttribDouble2(pageAttrib, "MarginLeft", m_document.MarginLeft)

@@ -920,7 +920,7 @@ namespace GalneVia.View
 		protected void Canvas_Click(object sender, System.EventArgs e)
 		{			
 			GalneVia.Form.CanvasContainer container = (GalneVia.Form.CanvasContainer)m_canvas.Parent;
-			container.MouseEvent(sender, CMessage.MouseEventType.Click, null);
+			container.MouseEvent(sender, CMessage.MouseEventType.Click, e as MouseEventArgs);
 		}
 
 		protected void Canvas_DoubleClick(object sender, System.EventArgs e)

@@ -179,14 +179,7 @@ namespace SelvaNex.AceView
 		/// </summary>
 		public void GetPageSize( out double width, out double height )
 		{
-			string attrib = m_clsDoc.BufferPage.PageAttrib;
-			width = DocUtil.GetAttribDouble2( attrib, "PageWidth", PageWidth );
-			height = DocUtil.GetAttribDouble2( attrib, "PageHeight", PageHeight );
-			if ( DocUtil.GetAttribInt2( attrib, "Orientation", Orientation ) == 1 ) {
-				double t = width;
-				width = height;
-				height = t;
-			}
+			m_clsDoc.clsDraw.clsDrawPageProp.GetPageSize( m_clsDoc.BufferPage.PageAttrib, out width, out height );
 		}
 		#endregion
 
