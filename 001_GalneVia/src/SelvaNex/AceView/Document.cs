@@ -417,9 +417,10 @@ namespace SelvaNex.AceView
 		}
 
 		/// <summary>
-		/// Draws the buffer page at scale pixels a unit on a new white bitmap of the page's size.
+		/// Draws the buffer page at scale pixels a unit on a new white bitmap of the page's size;
+		/// print is false on screen and true for the page's own output.
 		/// </summary>
-		private Bitmap RenderBufferPage( double scale )
+		private Bitmap RenderBufferPage( double scale, bool print )
 		{
 			double w, h, ox, oy, sx, sy;
 			GetPageSize( out w, out h );
@@ -432,24 +433,25 @@ namespace SelvaNex.AceView
 				g.Clear( Color.White );
 				g.ScaleTransform( (float)(scale * sx), (float)(scale * sy) );
 				g.TranslateTransform( (float)(ox / sx), (float)(oy / sy) );
-				m_clsDoc.clsDraw.RenderPage( g, m_clsDoc.BufferPage, m_pageIndex, false );
+				m_clsDoc.clsDraw.RenderPage( g, m_clsDoc.BufferPage, m_pageIndex, print );
 			}
 			return bmp;
 		}
 
 		public Bitmap GetPreviewBitmap( double zoom )
 		{
-			return RenderBufferPage( GetScreenScale( zoom ) );
+			return RenderBufferPage( GetScreenScale( zoom ), false );
 		}
 
 		/// <summary>
-		/// The page drawn widthInPixels wide, for saving as a picture.
+		/// The page drawn widthInPixels wide, for saving as a picture: as printed, without what
+		/// is drawn on screen only.
 		/// </summary>
 		public Bitmap GetPageBitmap( int widthInPixels )
 		{
 			double w, h;
 			GetPageSize( out w, out h );
-			return RenderBufferPage( widthInPixels / w );
+			return RenderBufferPage( widthInPixels / w, true );
 		}
 
 		/// <summary>
