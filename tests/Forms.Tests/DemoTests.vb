@@ -6,32 +6,6 @@
 Public Class DemoTests
 
     ''' <summary>
-    ''' Shows a new form of type T on its own STA thread, runs body on it and closes it; an
-    ''' exception thrown there is rethrown here.
-    ''' </summary>
-    Private Shared Sub WithForm(Of T As {Form, New})(ByVal body As Action(Of T))
-        Dim err As Exception = Nothing
-        Dim th As New Threading.Thread(
-            Sub()
-                Dim f As New T
-                Try
-                    f.Show()
-                    Application.DoEvents()
-                    body(f)
-                Catch ex As Exception
-                    err = ex
-                Finally
-                    f.Close()
-                    f.Dispose()
-                End Try
-            End Sub)
-        th.SetApartmentState(Threading.ApartmentState.STA)
-        th.Start()
-        th.Join()
-        If err IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(err).Throw()
-    End Sub
-
-    ''' <summary>
     ''' The first object of the current page whose data starts with text.
     ''' </summary>
     Private Shared Function Find(ByVal doc As Document, ByVal text As String) As CObject
@@ -84,21 +58,8 @@ Public Class DemoTests
         Try
             WithForm(Of Demo.frmReport)(
                 Sub(f)
-                    ' Save ends with a message box; a timer closes it as a person would.
-                    Dim closer As New Timer With {.Interval = 300}
-                    AddHandler closer.Tick,
-                        Sub()
-                            For Each o As Form In Application.OpenForms
-                                If o IsNot f Then
-                                    closer.Stop()
-                                    o.Close()
-                                    Exit For
-                                End If
-                            Next
-                        End Sub
-                    closer.Start()
+                    ' Save ends with a message box, which the runner closes as a person would.
                     f.btnSave.PerformClick()
-                    closer.Dispose()
 
                     Dim doc As Document = f.Viewer1.GetDocument()
                     Dim loaded As New Document
