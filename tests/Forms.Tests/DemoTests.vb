@@ -1,5 +1,5 @@
 ''' <summary>
-''' The Demo's samples 00, 01, 02, 08, 09 and 10, each opened as MainForm opens it and read
+''' The Demo's samples 00, 01, 02, 07, 08, 09 and 10, each opened as MainForm opens it and read
 ''' through its viewer's document. The runner starts from bin/runner, so the forms' "..\data"
 ''' paths reach bin/, where the build copies the Demo's data files.
 ''' </summary>
@@ -129,13 +129,14 @@ Public Class DemoTests
                 Dim doc As Document = f.Viewer1.GetDocument()
                 Dim text As CObject = Find(doc, "The town of Westerby")
                 Dim pages As Integer = CInt(text.GetProperty("PageCount"))
-                Assert.True(pages > 1)
+                Assert.True(pages > 2)
                 Assert.Equal(pages, doc.PageCount)
                 Assert.Equal(pages, f.cboPage.Items.Count)
 
-                ' A continued page starts its lines at the top of the effective area.
-                f.cboPage.SelectedIndex = 1
-                Assert.Equal(1, doc.PageIndex)
+                ' A continued page starts its lines at the top of the effective area (page 2 starts
+                ' with the blank line between two paragraphs, page 3 with text).
+                f.cboPage.SelectedIndex = 2
+                Assert.Equal(2, doc.PageIndex)
                 Assert.True(Inked(doc, 4, 20))
 
                 ' The closing string follows the text's last line on the last page, with no gap.
@@ -162,6 +163,22 @@ Public Class DemoTests
                 Assert.Equal(pages - 1, doc.PageIndex)
                 Assert.NotNull(Find(doc, "Page " & pages & " of " & pages))
                 Assert.Equal(CDbl(table.GetProperty("EndY")), Find(doc, "End of Table").Y, 6)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseDrawsItsTableFromTheAccessFile()
+        WithForm(Of Demo.frmDatabase)(
+            Sub(f)
+                Dim doc As Document = f.Viewer1.GetDocument()
+                Assert.Equal(3, doc.GetObjectCount())
+                Assert.NotNull(Find(doc, "Page 1"))
+                ' data_database.mdb's Table1: its first row, the captions, is the header row; the
+                ' ten companies after it make the table.
+                Dim header As CObject = Find(doc, "Company|Address|City")
+                Dim table As CObject = Find(doc, "Northfield Insurance|12 Harbour Road|Brampton;")
+                Assert.Equal(10, table.Data.Split(";"c).Length)
+                Assert.Equal(header.Y2, table.Y, 6)
             End Sub)
     End Sub
 
