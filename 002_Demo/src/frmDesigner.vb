@@ -114,6 +114,10 @@ Partial Public Class frmDesigner
 		Call Designer1.FilePrint(True)
 	End Sub
 
+	Private Sub mnuFileExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExit.Click
+		Me.Close()
+	End Sub
+
 	Private Sub mnuEditDeletePage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditDeletePage.Click
 		Call Designer1.EditDeletePage()
 	End Sub

@@ -307,6 +307,15 @@ Public Class DesignerTests
     End Sub
 
     <Fact>
+    Public Sub CustomReportDesignerExitClosesTheSample()
+        WithForm(Of Demo.frmDesigner)(
+            Sub(f)
+                Click(f, "mnuFileExit")
+                Assert.True(f.IsDisposed)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub BitmapDesignerKeepsItsWallpaperNamesObjectsAndSavesTheBitmap()
         WithForm(Of Demo.frmBitmapDesigner)(
             Sub(f)
