@@ -24,11 +24,12 @@ Friend Module FormRunner
     ''' Shows a new form of type T on its own STA thread, runs body on it and closes it. Every
     ''' dialog that opens meanwhile gets the next reply, or is closed (the welcome box in Load).
     ''' A file dialog is answered once no thumbnail waits on its thread. A test whose forms are
-    ''' still open after two minutes fails.
+    ''' still open after two minutes fails, and its dialogs are closed.
     ''' </summary>
     Friend Sub WithForm(Of T As {Form, New})(ByVal body As Action(Of T))
         Replies.Clear()
         Dim err As Exception = Nothing
+        Dim late As Boolean = False
         Dim th As New Threading.Thread(
             Sub()
                 Dim f As New T
@@ -41,6 +42,7 @@ Friend Module FormRunner
                             open.Add(o)
                         Next
                         For Each o As Form In open
+                            If late AndAlso o IsNot f AndAlso Not o.InvokeRequired Then o.Close()
                             If o IsNot f AndAlso Not o.InvokeRequired AndAlso o.Visible AndAlso Not answered.Contains(o) Then
                                 Dim thumbs As Object = ThumbnailLock(o)
                                 If thumbs IsNot Nothing AndAlso Not Threading.Monitor.TryEnter(thumbs) Then Exit For
@@ -73,7 +75,11 @@ Friend Module FormRunner
         th.SetApartmentState(Threading.ApartmentState.STA)
         th.IsBackground = True
         th.Start()
-        If Not th.Join(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException(GetType(T).Name & " or a dialog it opened did not close")
+        If Not th.Join(TimeSpan.FromMinutes(2)) Then
+            late = True
+            th.Join(TimeSpan.FromSeconds(10))
+            Throw New TimeoutException(GetType(T).Name & " or a dialog it opened did not close")
+        End If
         If err IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(err).Throw()
     End Sub
 
