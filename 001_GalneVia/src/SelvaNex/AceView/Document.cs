@@ -283,7 +283,14 @@ namespace SelvaNex.AceView
 		private CObject DrawObject( int type, double x, double y, double w, double h,
 		                            string data, string format, string attrib )
 		{
-			CObject obj = NewObject( "", type, x, y, w, h, data, format, attrib );
+			return AddUnlessExcluded( NewObject( "", type, x, y, w, h, data, format, attrib ) );
+		}
+
+		/// <summary>
+		/// An object whose Excluded property is true is returned without being added.
+		/// </summary>
+		private CObject AddUnlessExcluded( CObject obj )
+		{
 			if ( Generic.Util.CString.ToBoolean( obj.GetProperty( "Excluded", false ) ) ) {
 				return obj;
 			}
@@ -303,10 +310,7 @@ namespace SelvaNex.AceView
 			else if ( align == ALIGN_RIGHT ) {
 				obj.X = x - obj.W;
 			}
-			if ( Generic.Util.CString.ToBoolean( obj.GetProperty( "Excluded", false ) ) ) {
-				return obj;
-			}
-			return AddObject( obj );
+			return AddUnlessExcluded( obj );
 		}
 
 		public CObject DrawString( double x, double y, string text )
