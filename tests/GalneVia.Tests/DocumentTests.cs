@@ -42,11 +42,13 @@ namespace GalneVia.Tests
 			CObject t = doc.DrawText(100, 200, 300, "one two three four five six seven eight nine ten eleven twelve", "FontSize=12");
 			CObject row = doc.DrawTableRow(100, 400, "a|b|c", "TableFormat=100|100|100", "BorderOn=1");
 			CObject img = doc.DrawImage(500, 500, 100, 100, "FileName=" + RedPicture(), "KeepAspectRatio=0");
+			// A picture that is not found draws nothing, even when it asks for transparency.
+			doc.DrawImage(700, 700, 50, 50, "FileName=" + TempFile(".png"), "Transparent=1");
 			doc.StorePage();
 
 			Assert.True(s.W > 0 && s.H > 0);
 			Assert.True(t.H > 0 && row.H > 0);
-			Assert.Equal(4, doc.GetObjectCount());
+			Assert.Equal(5, doc.GetObjectCount());
 			Bitmap bmp = doc.GetPreviewBitmap(100);
 			Assert.Equal(816, bmp.Width);
 			Assert.Equal(Red, PixelAt(doc, bmp, s.X + s.W / 2, s.Y + s.H / 2));
@@ -71,6 +73,18 @@ namespace GalneVia.Tests
 			Assert.Equal(300, centre.X + centre.W / 2, 6);
 			Assert.Equal(300, right.X + right.W, 6);
 			Assert.Equal(3, doc.GetObjectCount());
+
+			// The centred text is drawn inside its box, not centred on its left edge.
+			doc.StorePage();
+			Bitmap bmp = doc.GetPreviewBitmap(100);
+			double x1, y1, x2, y2;
+			doc.PageToClient(100, centre.X, centre.Y, out x1, out y1);
+			doc.PageToClient(100, centre.X + centre.W, centre.Y + centre.H, out x2, out y2);
+			int inkLeft = bmp.Width;
+			for (int y = (int)y1; y < (int)y2; y++)
+				for (int x = 0; x < bmp.Width; x++)
+					if (bmp.GetPixel(x, y).GetBrightness() < 0.5 && x < inkLeft) inkLeft = x;
+			Assert.InRange(inkLeft, (int)x1 - 1, (int)x2);
 		}
 
 		[Fact]

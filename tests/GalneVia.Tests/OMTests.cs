@@ -202,6 +202,26 @@ namespace GalneVia.Tests
 			}
 			Assert.Equal("5", map.Item(0));
 			Assert.False(map.IsItemPresent("b"));
+
+			map.Add("n", null);
+			Assert.Null(map.Clone().Item("n"));
+
+			// Inserting a present key fails and leaves the collection as it was.
+			Generic.Util.CCollection cc = new Generic.Util.CCollection();
+			cc.Add("a", "1");
+			cc.Add("b", "2");
+			Assert.Throws<System.ArgumentException>(() => cc.Insert("b", "3", 0));
+			Assert.Equal(2, cc.Count);
+			Assert.Equal(new[] { "a", "b" }, new[] { cc.Key(0), cc.Key(1) });
+		}
+
+		[Fact]
+		public void CollectionsAndValuesConvertBack()
+		{
+			Generic.Util.CCollection cc = Generic.Util.CString.StringToCCollection("a=1;b=2;c=3", ";", "=");
+			Assert.Equal("a=1;b=2;c=3", Generic.Util.CString.CCollectionToString(cc, ";", "="));
+			Assert.IsType<float>(Generic.Util.CString.ToConvert(1.5f));
+			Assert.IsType<int>(Generic.Util.CString.ToConvert(2));
 		}
 
 		[Fact]
@@ -246,6 +266,11 @@ namespace GalneVia.Tests
 			Assert.True(new IO().ReadText(buf, back));
 			Assert.Equal(new[] { "doc.PageIndex=0", "", "doc.AddObject(\"\u00e9\u4e2d\")" }, Cast(back));
 			Assert.Equal("a\r\n", Generic.Util.CBuffer.BufferToString(CStringColToBuffer.StringColToBuffer(new StringCollection { "a" })));
+
+			// A new stream takes an insert before any put.
+			Generic.Util.CMemStream stream = new Generic.Util.CMemStream();
+			stream.Insert("head", 0);
+			Assert.Equal("head", Generic.Util.CBuffer.BufferToString(stream.GetBuffer()));
 		}
 
 		static string[] Cast(StringCollection c)

@@ -65,6 +65,7 @@ namespace GalneVia.Draw
 				drawLineColor = CDrawProperty.GetObjPropertyColor(obj, "FillColor", m_document.FillColor);
 				drawBrush = new SolidBrush(drawLineColor);
 				g.FillRectangle(drawBrush, x, y, w, h);
+				drawBrush.Dispose();
 			}
 
 			// draw a border
@@ -133,6 +134,8 @@ namespace GalneVia.Draw
 
 
 			g.Restore(saveState);
+			drawBrush2.Dispose();
+			format.Dispose();
 		}
 
 		private void ApplyRotate(Graphics g, double x, double y, double rotation)

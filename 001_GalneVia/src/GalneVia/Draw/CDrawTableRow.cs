@@ -208,8 +208,11 @@ namespace GalneVia.Draw
                 }
                 obj.SetMemProperty("CellList", ccCell);
             }
+            else
+            {
+                for (i = 0; i < ncols; i++) totalw = totalw + w_cols[i];
+            }
     
-            // When no cells are built, totalw stays 0 and the row width is set to 0.
             obj.W = totalw;
             obj.H = row_h;
  

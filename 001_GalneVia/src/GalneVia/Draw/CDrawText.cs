@@ -86,7 +86,7 @@ namespace GalneVia.Draw
 				drawFillBrush = new SolidBrush(drawFillBrushColor);
 				g.FillRectangle(drawFillBrush,
 					x, y, w, h);
-
+				drawFillBrush.Dispose();
 			}
 
 			// Passing -1 as the end index draws every wrapped line; the top margin is added here,

@@ -99,6 +99,8 @@ namespace GalneVia.Draw
 						break;
 				}
 			}
+			drawBrush.Dispose();
+			format.Dispose();
 		}
 
 		/// <summary>

@@ -117,7 +117,7 @@ namespace GalneVia.Draw
 
 			// Transparency is applied only to bitmaps. A metafile skips it, since SetTransparent
 			// casts to Bitmap.
-			if (obj.PropertyExists("Transparent") && !IsMetafile(obj))
+			if (image != null && obj.PropertyExists("Transparent") && !IsMetafile(obj))
 			{
 				string tranparentString;
 				tranparentString = (string)obj.GetProperty("Transparent");
@@ -128,7 +128,9 @@ namespace GalneVia.Draw
 				image = myImage;
 			}
 
-			obj.SetMemProperty("Image", image);
+			// A picture not found is not cached, so a buffer attached later, as a document load
+			// does, is still read.
+			if (image != null) obj.SetMemProperty("Image", image);
 			return (image);
 		}
 
@@ -199,7 +201,7 @@ namespace GalneVia.Draw
 			// Try the same path as the document
 			string tmpName;
 			tmpName = (string)m_document.GetProperty("FileName");
-			tmpName = Generic.Util.CString.ReplaceString(tmpName, @"//", @"//");
+			tmpName = Generic.Util.CString.ReplaceString(tmpName, @"/", @"\");
 			tmpName = Generic.Util.CString.RevGetPartBefore(tmpName, @"\");
 			fileName = tmpName + @"\" + fileName;
 			if (File.Exists(fileName))
@@ -248,7 +250,7 @@ namespace GalneVia.Draw
 			// Try the same path as the document
 			string tmpName;
 			tmpName = (string)m_document.GetProperty("FileName");
-			tmpName = Generic.Util.CString.ReplaceString(tmpName, @"//", @"//");
+			tmpName = Generic.Util.CString.ReplaceString(tmpName, @"/", @"\");
 			tmpName = Generic.Util.CString.RevGetPartBefore(tmpName, @"\");
 			fileName = tmpName + @"\" + fileName;
 			if (File.Exists(fileName))

@@ -55,7 +55,7 @@ namespace GalneVia.Form
 		public Bitmap Bitmap
 		{
 			get { return m_bitmap; }
-			set { m_bitmap = value; }
+			set { SetBitmap(value); }
 		}
 		#endregion
 
@@ -91,7 +91,6 @@ namespace GalneVia.Form
 		{
 			m_bitmap = bitmap;
 			// The tracker keeps its own reference to the bitmap and uses it to erase rubber bands.
-			// Setting only the Bitmap property leaves the tracker with the old bitmap.
 			m_tracker.SetBackgroundBitmap( m_bitmap );
 		}
 		#endregion

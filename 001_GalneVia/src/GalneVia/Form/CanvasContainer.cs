@@ -68,6 +68,8 @@ namespace GalneVia.Form
 				{
 					components.Dispose();
 				}
+				if(m_bmpHorzRuler != null) m_bmpHorzRuler.Dispose();
+				if(m_bmpVertRuler != null) m_bmpVertRuler.Dispose();
 			}
 			base.Dispose( disposing );
 		}
@@ -385,6 +387,7 @@ namespace GalneVia.Form
 			{
 				ResizeHorzRuler();
 				UpdateHorzRulerPos();
+				if(m_bmpHorzRuler != null) m_bmpHorzRuler.Dispose();
 				m_bmpHorzRuler 
 					= CRulerDraw.GetHorzRulerBitmap(document, m_canvas.Width, m_bInchUnitRuler);
 				picHorzRuler.Invalidate();
@@ -394,6 +397,7 @@ namespace GalneVia.Form
 			{
 				ResizeVertRuler();
 				UpdateVertRulerPos();
+				if(m_bmpVertRuler != null) m_bmpVertRuler.Dispose();
 				m_bmpVertRuler
 					= CRulerDraw.GetVertRulerBitmap(document, m_canvas.Height,  m_bInchUnitRuler);
 				picVertRuler.Invalidate();

@@ -57,9 +57,10 @@ namespace GalneVia.Form
 
 		protected  override void OnPaint(PaintEventArgs e)
 		{
-			// Fills the whole client area with one colour; the brush is not disposed here.
+			// Fills the whole client area with one colour.
 			SolidBrush brush = new SolidBrush(Color.Red);
 			e.Graphics.FillRectangle(brush, 0, 0, Width, Height);
+			brush.Dispose();
 		}
 
 		private void Toolbar_Load(object sender, System.EventArgs e)

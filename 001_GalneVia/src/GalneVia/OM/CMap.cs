@@ -45,7 +45,7 @@ namespace GalneVia.OM
                 key = this.m_keyList[i];
                 t = this.m_vector[i];
 
-                string objectName = t.ToString();
+                string objectName = Convert.ToString(t);
 
                 newObject = GetObject(t, objectName);
                 pMap.Add(key, newObject);
@@ -212,14 +212,13 @@ namespace GalneVia.OM
         }
 
         /// <summary>
-        /// This is a linear search with ordinal-culture CompareTo, so lookups by index grow slower
-        /// as the map grows.
+        /// This is a linear ordinal search, so lookups by index grow slower as the map grows.
         /// </summary>
         public int GetItemIndex(string key)
         {
             for (int i = 0; i < this.m_keyList.Count; i++)
             {
-                if (this.m_keyList[i].CompareTo(key) == 0)
+                if (string.CompareOrdinal(this.m_keyList[i], key) == 0)
                 {
                     return i;
                 }
@@ -265,17 +264,17 @@ namespace GalneVia.OM
         }
 
         /// <summary>
-        /// The item keeps its position. If key2 is already present, Hashtable.Add throws after the
-        /// old key has been removed.
+        /// The item keeps its position. If key2 is already present, Hashtable.Add throws before the
+        /// old key is removed.
         /// </summary>
         public void SetKey(string key, string key2)
         {
             int index = GetItemIndex(key);
-            if (index < 0)
+            if (index < 0 || key2 == key)
                 return;
 
-            this.m_map.Remove(key);
             this.m_map.Add(key2, this.m_vector[index]);
+            this.m_map.Remove(key);
             this.m_keyList[index] = key2;
         }
     }

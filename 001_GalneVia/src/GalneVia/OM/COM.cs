@@ -22,14 +22,14 @@ namespace GalneVia.OM
 
             pSection.name = this.name;
 
-            // If cloning the items throws, the copy keeps its new empty item list, so the failure
-            // shows up only as missing items.
+            // If cloning the items throws, the failure is passed on to the caller.
             try {
                 pSection.pItemList = this.pItemList.Clone();
             }
 
             catch(Exception e) {
                 string msg = e.Message;
+                throw;
             }
 
             return pSection;

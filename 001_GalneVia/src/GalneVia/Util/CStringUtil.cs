@@ -130,9 +130,9 @@ namespace GalneVia.Util
 			s = sl[0];
 			// A quoted value such as name="a;b" keeps only the text between the first two quotes.
 			// A ";" inside the quotes still ends the value first, because the token2 split happens
-			// before this step.
+			// before this step; the quote appended here closes such a cut value, giving "a".
 			if(s.IndexOf("\"")>=0)
-			{	sl = ParseString(s,"\"","\"");
+			{	sl = ParseString(s + "\"","\"","\"");
 				s = sl[0];
 			}
 
@@ -707,7 +707,7 @@ namespace GalneVia.Util
 		}
 		/// <summary>
 		/// Merges the bounds of each sub-object into one box. Sub-objects that cannot be parsed are
-		/// skipped. If the first one fails, the zero initial values take part in the merge.
+		/// skipped; the box starts from the first one that parses.
 		/// </summary>
 		public static double[] GetPolyObjectBoundingRect(string data,string token_subobject,string token_pointarray)
 		{
@@ -716,13 +716,15 @@ namespace GalneVia.Util
 			if(subobjList.Length == 0)	return null;
 			
 			double		left = 0, top=0, right=0,bottom=0;
+			bool		found = false;
 
 			for(int i=0;i<subobjList.Length;i++)
 			{	double[] p = GetBoundingRect1(subobjList[i],token_pointarray);
 
 				if(p != null)
-				{	if(i==0)
-					{	left = p[0];
+				{	if(!found)
+					{	found = true;
+						left = p[0];
 						top = p[1];
 						right = p[2];
 						bottom = p[3];

@@ -507,6 +507,7 @@ namespace GalneVia.View
 					m_tracker.Update();
 					m_tracker.Track(x, y);
 				}
+				return;
 			}
 			
 			//....anyway continue to run tracker...

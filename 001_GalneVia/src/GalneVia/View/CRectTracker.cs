@@ -1208,9 +1208,9 @@ namespace GalneVia.View
 		/// </summary>
 		public void Update()
 		{
-			// The Graphics created here is not disposed.
 			Graphics g = m_control.CreateGraphics();
 			this.Draw(g);
+			g.Dispose();
 		}
 		#endregion
 
@@ -1225,6 +1225,7 @@ namespace GalneVia.View
 			DrawBackgroundBitmap(g);
 
 			this.Draw(g);
+			g.Dispose();
 		}
 		#endregion
 
@@ -1243,6 +1244,7 @@ namespace GalneVia.View
 			// 그림을 다시 그림(지우기)
 			Graphics g = m_control.CreateGraphics();
 			DrawBackgroundBitmap(g);
+			g.Dispose();
 		}
 		#endregion
         

@@ -53,6 +53,7 @@ namespace GalneVia.View
 			Graphics g = Graphics.FromImage(bmp);
 			DrawRuler(g, document, w, length, inchUnitRuler, true);
 			FillBorder(g, 0, HEIGHT -BORDER_WIDTH, w, BORDER_WIDTH);
+			g.Dispose();
 			return bmp;
 		}
 
@@ -68,6 +69,7 @@ namespace GalneVia.View
 			Graphics g = Graphics.FromImage(bmp);
 			DrawRuler(g, document, h, length, inchUnitRuler, false);
 			FillBorder(g, HEIGHT -BORDER_WIDTH,  0, BORDER_WIDTH, h);
+			g.Dispose();
 			return bmp;
 		}
 
@@ -228,6 +230,7 @@ namespace GalneVia.View
 		{
 			SolidBrush  brush = new SolidBrush(System.Drawing.Color.LightGray);
 			g.FillRectangle(brush, x, y, w, h);
+			brush.Dispose();
 		}
 
 		private static void GetPen()

@@ -10,12 +10,13 @@ namespace Generic.Util
         {
             try
             {
-                // The Graphics and brush used for filling are not disposed here. Any failure, such
-                // as a zero size, gives null.
+                // Any failure, such as a zero size, gives null.
                 Bitmap bitmap = new Bitmap(w, h);
                 Graphics graph = Graphics.FromImage(bitmap);
                 SolidBrush sb = new SolidBrush(clr);
                 graph.FillRectangle(sb, 0, 0, bitmap.Width, bitmap.Height);
+                sb.Dispose();
+                graph.Dispose();
                 return bitmap;
             }
             catch
@@ -66,6 +67,7 @@ namespace Generic.Util
             Graphics g = Graphics.FromImage(bitmapDest);
             Rectangle dest = new Rectangle(0, 0, w, h);
             g.DrawImage(bitmap, dest, x, y, w, h, GraphicsUnit.Pixel);
+            g.Dispose();
             return bitmapDest;
         }
 

@@ -89,10 +89,10 @@ namespace Generic.Util
         public void Insert(String key, Object objValue, int index)
         {
             // The index must already exist, so this cannot append; with a key already present,
-            // Hashtable.Add throws after the key list has already changed.
+            // Hashtable.Add throws before the key list changes.
             if (!Exists(index)) return;
-            m_map.Insert(index, key);
             m_vector.Add(key, objValue);
+            m_map.Insert(index, key);
         }
 
         public int Count

@@ -68,7 +68,7 @@ namespace Generic.Util
             }
 
             long src_size = src.Length;
-            long dest_size = dest.Length;
+            long dest_size = dest == null ? 0 : dest.Length;
 
             // A position at or past the end appends.
             if (position > dest_size - 1)

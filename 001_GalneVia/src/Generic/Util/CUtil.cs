@@ -1030,7 +1030,7 @@ namespace Generic.Util
                 return  ToDouble(typeName);	  
 
             if(name == "Single")
-               return  ToFloat(typeName);
+               return  ToFloat(typeName, 0);
             
           if(name == "String")
               return typeName;
@@ -1187,10 +1187,10 @@ namespace Generic.Util
 
          int size = ccIn.Count;
          string val = "";
-         for (int i = 1; i < size; i++)
+         for (int i = 0; i < size; i++)
          {
             val += (ccIn.Key(i) + valueSep + ccIn.Item(i));
-            if (i == (size - 1))
+            if (i < (size - 1))
                val += itemSep;
          }
          return val;

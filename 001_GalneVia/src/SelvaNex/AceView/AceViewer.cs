@@ -46,8 +46,9 @@ namespace SelvaNex.AceView
             // A new bitmap's Graphics carries the screen's horizontal DPI (Mono leaves the bitmap's
             // own resolution at 0), which is rounded and later stored on each document as its
             // screen unit.
-            Bitmap testBitmap = new Bitmap(100, 100);
-            m_screenResolution = Generic.Util.CString.RoundToInteger(Graphics.FromImage(testBitmap).DpiX);
+            using (Bitmap testBitmap = new Bitmap(100, 100))
+            using (Graphics testGraphics = Graphics.FromImage(testBitmap))
+                m_screenResolution = Generic.Util.CString.RoundToInteger(testGraphics.DpiX);
 
 			m_clsApp = new GalneVia.View.CAppView();
 			m_clsMessage = m_clsApp.GetMessageClass();
@@ -132,6 +133,7 @@ namespace SelvaNex.AceView
 		{
 			SolidBrush brush = new SolidBrush( Color.DarkGray );
 			e.Graphics.FillRectangle( brush, 0, 0, this.Width, this.Height );
+			brush.Dispose();
 		}
 
 		/// <summary>
