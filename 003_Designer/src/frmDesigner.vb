@@ -280,6 +280,8 @@ Public Class frmDesigner
             Dim res As DialogResult = MessageBox.Show("Save Changes?", "Save Changes?", System.Windows.Forms.MessageBoxButtons.YesNo)
             If res = System.Windows.Forms.DialogResult.Yes Then
                 mnuFileSave_Click(Nothing, Nothing)
+                ' Still untitled, the document was not saved (Save As cancelled), so it stays.
+                If m_strReportFile = "" Then Exit Sub
             End If
         End If
         NewDocument()

@@ -51,6 +51,7 @@ Public Class frmEdit
         For i As Integer = 0 To n - 1
             lstFont.Items.Add(fonts.Families(i).Name)
         Next
+        fonts.Dispose()
         lstFont.SetSelected(0, False)
         ' SetObject must be called before the form is shown, or the fields stay blank.
         If m_obj IsNot Nothing Then
@@ -142,7 +143,12 @@ Public Class frmEdit
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' OK writes the edited values straight into the object passed to SetObject and marks it
-        ' dirty.
+        ' dirty. A position that is not a number is refused first: nothing is written and the
+        ' dialog stays open. W and H cannot be edited.
+        If Not (IsNumeric(txtX.Text) And IsNumeric(txtY.Text)) Then
+            MsgBox("X and Y must be numbers.")
+            Exit Sub
+        End If
         m_bDirty = True
         m_obj.X = CDbl(txtX.Text)
         m_obj.Y = CDbl(txtY.Text)

@@ -341,6 +341,8 @@ Public Class Designer
 
             If (sel = DialogResult.Yes) Then
                 FileSave()
+                ' Still untitled, the document was not saved (Save As cancelled), so it stays.
+                If (m_strReportFile = "") Then Return
             End If
         End If
 

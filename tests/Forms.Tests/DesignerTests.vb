@@ -101,13 +101,32 @@ Public Class DesignerTests
 
     ''' <summary>
     ''' A double click on the selected object opens frmEdit; its OK applies the name, position,
-    ''' data, format and attributes typed there.
+    ''' data, format and attributes typed there. A position that is not a number is refused
+    ''' with a message, the dialog open; Cancel then leaves the object as it was.
     ''' </summary>
     Private Shared Sub EditByDoubleClick(ByVal viewer As AceViewer)
         Dim doc As Document = viewer.GetDocument()
-        doc.AddObject("strObject1", CObject.Types.String, 100, 100, 100, 100, "Your string here", "", "FontSize=10")
+        Dim s As CObject = doc.AddObject("strObject1", CObject.Types.String, 100, 100, 100, 100, "Your string here", "", "FontSize=10")
         viewer.Preview()
         viewer.SelectObject("strObject1")
+        Dim told As Boolean = False
+        ' The presses are posted, so that the message they bring is answered like any dialog.
+        Replies.Enqueue(Sub(o)
+                            o.Controls("txtX").Text = "150"
+                            o.Controls("txtY").Text = "top"
+                            o.BeginInvoke(New Action(Sub()
+                                                         CType(o.Controls("btnOK"), Button).PerformClick()
+                                                         CType(o.Controls("btnCancel"), Button).PerformClick()
+                                                     End Sub))
+                        End Sub)
+        Replies.Enqueue(Sub(o)
+                            told = True
+                            o.Close()
+                        End Sub)
+        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(viewer.GetObject("PreviewPage"), New Object() {EventArgs.Empty})
+        Assert.True(told)
+        Assert.Equal({100.0, 100.0}, {s.X, s.Y})
+
         Replies.Enqueue(Sub(o)
                             o.Controls("txtName").Text = "title"
                             o.Controls("txtX").Text = "150"
@@ -265,6 +284,7 @@ Public Class DesignerTests
     ''' <summary>
     ''' Two pages saved through Save As, dropped by New and brought back through Open, as a
     ''' script and as a document; the title shows the file's name and the page list both pages.
+    ''' New whose Save As is cancelled drops nothing.
     ''' </summary>
     Private Shared Sub SaveNewOpen(ByVal f As Form, ByVal viewer As AceViewer, ByVal cboPage As ComboBox)
         Dim doc As Document = viewer.GetDocument()
@@ -274,6 +294,12 @@ Public Class DesignerTests
         doc.AddObject("b", CObject.Types.Ellipse, 300, 300, 200, 100, "", "", "")
         doc.StorePage()
         doc.PageIndex = 0
+        ' New, answered Yes, with Save As cancelled keeps the untitled document.
+        Replies.Enqueue(Press("Yes"))
+        Replies.Enqueue(Press("Cancel"))
+        Click(f, "mnuFileNew")
+        Assert.Equal({2, 1}, {doc.PageCount, doc.GetObjectCount()})
+        Assert.True(doc.ObjectExists("a"))
         For Each ext As String In {".txt", ".avd"}
             Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "designer" & ext)
             Try
@@ -304,6 +330,23 @@ Public Class DesignerTests
     <Fact>
     Public Sub CustomReportDesignerSavesAndReopensScriptsAndDocuments()
         WithForm(Of Demo.frmDesigner)(Sub(f) SaveNewOpen(f, f.Designer1.Viewer, f.Designer1.cboPage))
+    End Sub
+
+    <Fact>
+    Public Sub DesignerProgramSaysWhyItCannotPrint()
+        ' With no printer installed, as here, OK in the print dialog ends in a message saying
+        ' why nothing was printed; with a printer the job prints and nothing is said.
+        Dim told As Boolean = False
+        WithForm(Of Global.Designer.frmDesigner)(
+            Sub(f)
+                Replies.Enqueue(Press("OK"))
+                Replies.Enqueue(Sub(o)
+                                    told = True
+                                    o.Close()
+                                End Sub)
+                Click(f, "mnuFilePrint")
+            End Sub)
+        Assert.Equal(Printing.PrinterSettings.InstalledPrinters.Count = 0, told)
     End Sub
 
     <Fact>
