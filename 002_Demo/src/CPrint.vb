@@ -36,6 +36,8 @@ Public Class CPrint
 
             pd.Print()
         Catch ex As Exception
+            ' With no printer, or a printer that fails, the user is told why.
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 

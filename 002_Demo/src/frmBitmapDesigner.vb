@@ -79,6 +79,9 @@ Public Class frmBitmapDesigner
 
     Private Sub mnuFileNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileNew.Click
         Designer1.FileNew()
+        ' A document New cleared (an empty single page) takes its background with it; New that
+        ' was cancelled keeps both.
+        If Document1.GetObjectCount() = 0 And Document1.PageCount = 1 Then m_wallpaperObj = Nothing
     End Sub
 
     Private Sub mnuFileOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileOpen.Click
@@ -199,6 +202,8 @@ Public Class frmBitmapDesigner
 
     Private Sub Designer1_OnUpdateFileName(ByRef filename As String) Handles Designer1.OnUpdateFileName
         Me.Text = PROGRAM_NAME + " - " + filename
+        ' A file opened or saved: its own Wallpaper object, or none, is the background.
+        m_wallpaperObj = Document1.GetObject(NAM_Wallpaper)
     End Sub
 
     Private Sub btnBackground_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBackground.Click
@@ -220,6 +225,7 @@ Public Class frmBitmapDesigner
         Document1.PageWidth = bmp.Width
         Document1.PageHeight = bmp.Height
         m_wallpaperObj = Document1.DrawImage(0, 0, bmp.Width, bmp.Height, "FileName=" + fileName, "")
+        bmp.Dispose()
         ' The wallpaper is kept only in m_wallpaperObj, not in the document, so it cannot be
         ' selected or moved. DrawPageBegin paints it under every page instead.
         document1.RemoveObject(m_wallpaperObj.Name)
@@ -324,6 +330,7 @@ Public Class frmBitmapDesigner
         ' bitmap1.bmp. Bitmap.Save gets the name as it is, so it is built with the machine's
         ' directory separator.
         bmp1.Save(fileName, System.Drawing.Imaging.ImageFormat.Bmp)
+        bmp1.Dispose()
         MsgBox("Bitmap saved to: " + fileName)
     End Sub
 

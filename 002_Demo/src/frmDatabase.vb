@@ -15,9 +15,9 @@ Public Class frmDatabase
         Viewer1.SetDocument(Document1)
 
         Dim colData As Collection
-        ' LoadData returns False only when the table could not be read; the cursor is restored
-        ' before leaving.
-        If LoadData(colData) = False Then
+        ' LoadData returns False only when the table could not be read; a table with no rows has
+        ' nothing to draw either. The cursor is restored before leaving.
+        If LoadData(colData) = False OrElse colData.Count = 0 Then
             Me.Cursor = Cursors.Default
             Exit Sub
         End If
@@ -147,12 +147,13 @@ Public Class frmDatabase
             olecnn = New OleDb.OleDbConnection(strConnection)
             table = New DataTable
             oleApt = New OleDb.OleDbDataAdapter(strSQL, olecnn)
-            ' Fill opens and closes the connection itself; any failure returns False.
+            ' Fill opens and closes the connection itself; any failure is shown and returns False.
             oleApt.Fill(table)
             out_table = table
 
             Return True
         Catch ex As Exception
+            MsgBox(ex.Message)
             Return False
         End Try
     End Function

@@ -260,7 +260,7 @@ Public Class frmReport
         obj = Document1.DrawTable(dX, dY, s, "TableFormat=200|83.333|83.333|83.333|83.333|83.333|83.333", _
                         "FontSize=10;BorderOn=1;Align=1")
 
-        s = "TOTAL|67,947|70.5|7,970|8.3|75,917|78.8"
+        s = "TOTAL|88,396|91.7|7,970|8.3|96,366|100.0"
         dY += obj.H
         obj = Document1.DrawTable(dX, dY, s, "TableFormat=200|83.333|83.333|83.333|83.333|83.333|83.333", _
                         "FontSize=10;FontBold=1;BorderOn=1;Align=1;FillColor=RGB(255,255,0);FillOn=1")

@@ -169,8 +169,6 @@ Public Class frmTechDraw
         X = AVX2 + W
         Y1 = AVY1 + TP(2160) - 2 * connH
 
-        ' The callee takes Integer parameters, so these values are rounded. X = 437.5 and W = 37.5
-        ' both become 438 and 38.
         Call Draw_Hkup_AVPage_VideoDevices(X, Y1, H, W, connH)
 
         'The rest are audio speakers in fixed position
@@ -280,7 +278,7 @@ Public Class frmTechDraw
         Document1.DrawText(nX1, nY1, nWidth, sText, sProp)
     End Sub
     Private Sub DrawConnection(ByVal nPenWidth As Integer, ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double)
-        Dim sTmp As String = "PenWidth" & nPenWidth
+        Dim sTmp As String = "PenWidth=" & nPenWidth
         Document1.DrawLine(x1, y1, x2, y2, sTmp)
     End Sub
     Private Sub DrawArrow(ByVal startX1 As Double, ByVal startY1 As Double, ByVal nType As Integer)
@@ -298,7 +296,7 @@ Public Class frmTechDraw
                 Document1.DrawLine(startX1 - fMargin, startY1 - fMargin, startX1 + fMargin, startY1 + fMargin, "")
         End Select
     End Sub
-    Private Sub Draw_Hkup_AVPage_VideoDevices(ByVal x1 As Integer, ByVal y1 As Integer, ByVal h As Integer, ByVal w As Integer, ByVal nHeight As Integer)
+    Private Sub Draw_Hkup_AVPage_VideoDevices(ByVal x1 As Double, ByVal y1 As Double, ByVal h As Double, ByVal w As Double, ByVal nHeight As Double)
         Dim nConnectors As Integer
         Dim i As Integer
         Dim y As Double
@@ -338,8 +336,8 @@ Public Class frmTechDraw
             'Draw TV1
             Call DrawLabel("TV" & 3 - i, AVX1, AVY1 + TP(2160) - i * nHeight, AVY1, 2, 0, 0, 0)
             'Draw Right arrow
-            Call DrawConnection(0, x1 - w, y1 + 0.5 * nHeight, x1, y1 + 0.5 * nHeight)
-            Call DrawArrow(x1 - w, y1 + 0.5 * nHeight, 1)
+            Call DrawConnection(0, x1 - w, y + 0.5 * nHeight, x1, y + 0.5 * nHeight)
+            Call DrawArrow(x1 - w, y + 0.5 * nHeight, 1)
             Call DrawConnection(TP(20), x1 + 2 * w + conDeviceWidth, y + 0.5 * nHeight, x1 + 2 * w + conDeviceWidth + w / 2, y + 0.5 * nHeight)
             Call DrawArrow(x1 + 2 * w + conDeviceWidth, y + 0.5 * nHeight, 1)
 

@@ -93,18 +93,37 @@ Public Class DemoTests
                 ' Input labels end at the receiver's right edge, x = 400, where the arrows point.
                 Dim vcr As CObject = Find(doc, "VCR1")
                 Assert.Equal(400, vcr.X + vcr.W, 6)
-                Dim heads As Integer = 0
+                Dim heads As New List(Of Double)
                 For i As Integer = 0 To doc.GetObjectCount() - 1
                     Dim o As CObject = doc.GetObject(i)
-                    If o.Type = CObject.Types.Arrow AndAlso Math.Abs(o.X + o.W - 400) < 0.000001 Then heads += 1
+                    If o.Type = CObject.Types.Arrow AndAlso Math.Abs(o.X + o.W - 400) < 0.000001 Then heads.Add(o.Y)
                 Next
-                Assert.Equal(20, heads)
+                ' One arrow on each input row: the two TV rows have one each.
+                Assert.Equal(20, heads.Count)
+                Assert.Equal(20, New HashSet(Of Double)(heads).Count)
                 ' The legend sits 1/16 inch above the bottom of the effective area.
                 Dim legend As CObject = Find(doc, "Project:")
                 Assert.Equal(doc.EffectivePageHeight - 6.25, legend.Y2, 6)
                 f.cboZoom.SelectedIndex = 3
                 Assert.Equal(150, f.Viewer1.Zoom)
             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TechDrawingSaysWhyItCannotPrint()
+        ' With no printer installed, as here, OK in the print dialog ends in a message saying
+        ' why nothing was printed; with a printer the job prints and nothing is said.
+        Dim told As Boolean = False
+        WithForm(Of Demo.frmTechDraw)(
+            Sub(f)
+                Replies.Enqueue(Sub(o) CType(o.AcceptButton, Button).PerformClick())
+                Replies.Enqueue(Sub(o)
+                                    told = True
+                                    o.Close()
+                                End Sub)
+                f.btnPrint.PerformClick()
+            End Sub)
+        Assert.Equal(Printing.PrinterSettings.InstalledPrinters.Count = 0, told)
     End Sub
 
     <Fact>
@@ -180,6 +199,24 @@ Public Class DemoTests
                 Assert.Equal(10, table.Data.Split(";"c).Length)
                 Assert.Equal(header.Y2, table.Y, 6)
             End Sub)
+
+        ' With Table1 emptied (the row counts of its definition page, 4, and of its one data
+        ' page, 5, set to 0) the sample opens on an empty page, its cursor back to the arrow.
+        Dim file As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "data_database.mdb")
+        Dim full() As Byte = IO.File.ReadAllBytes(file)
+        Try
+            Dim empty() As Byte = CType(full.Clone(), Byte())
+            empty(4 * 4096 + 16) = 0
+            empty(5 * 4096 + 12) = 0
+            IO.File.WriteAllBytes(file, empty)
+            WithForm(Of Demo.frmDatabase)(
+                Sub(f)
+                    Assert.Equal(0, f.Viewer1.GetDocument().GetObjectCount())
+                    Assert.Equal(Cursors.Default, f.Cursor)
+                End Sub)
+        Finally
+            IO.File.WriteAllBytes(file, full)
+        End Try
     End Sub
 
     <Fact>

@@ -415,6 +415,33 @@ Public Class DesignerTests
                 Finally
                     IO.File.Delete(bmpFile)
                 End Try
+
+                ' New drops the wallpaper with the document, and so does opening a file that has
+                ' none: a file saved after either holds no wallpaper.
+                Try
+                    Replies.Enqueue(Press("No"))
+                    f.mnuFileNew.PerformClick()
+                    Replies.Enqueue(FileName(file))
+                    f.mnuFileSaveAs.PerformClick()
+                    Dim saved As New Document
+                    Assert.True(saved.LoadScript(file))
+                    Assert.False(saved.ObjectExists("Wallpaper"))
+                    IO.File.Delete(file)
+
+                    Replies.Enqueue(FileName(Data("graph09.bmp")))
+                    f.btnBackground.PerformClick()
+                    Replies.Enqueue(FileName(Data(IO.Path.Combine("images", "bitmap1.txt"))))
+                    f.mnuFileOpen.PerformClick()
+                    Assert.Equal(3, doc.GetObjectCount())
+                    Replies.Enqueue(FileName(file))
+                    f.mnuFileSaveAs.PerformClick()
+                    saved = New Document
+                    Assert.True(saved.LoadScript(file))
+                    Assert.Equal(3, saved.GetObjectCount())
+                    Assert.False(saved.ObjectExists("Wallpaper"))
+                Finally
+                    IO.File.Delete(file)
+                End Try
             End Sub)
     End Sub
 
