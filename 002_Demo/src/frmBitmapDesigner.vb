@@ -81,7 +81,10 @@ Public Class frmBitmapDesigner
         Designer1.FileNew()
         ' A document New cleared (an empty single page) takes its background with it; New that
         ' was cancelled keeps both.
-        If Document1.GetObjectCount() = 0 And Document1.PageCount = 1 Then m_wallpaperObj = Nothing
+        If Document1.GetObjectCount() = 0 And Document1.PageCount = 1 Then
+            m_wallpaperObj = Nothing
+            Viewer1.Preview()
+        End If
     End Sub
 
     Private Sub mnuFileOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileOpen.Click
