@@ -797,7 +797,7 @@ namespace GalneVia.View
 				obj.Type == CObject.Barcode2D ||
 				obj.Type == CObject.IMAGE)
 			{
-				handleMask = 271/*hardcording*/;
+				handleMask = CRectTracker.HANDLEMASK_4CORNERS;
 			}
 			else if (obj.Type == CObject.HORZLINE)
 			{
