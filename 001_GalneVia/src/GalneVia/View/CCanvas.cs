@@ -129,7 +129,7 @@ namespace GalneVia.View
 			}
 
 			AddSelect(index);
-			CObject obj = (CObject)m_document.GetObject(index);
+			CObject obj = m_document.GetObject(index);
 			
 			m_tracker.HandleMask = GetObjectHandleMask(obj);
 			m_tracker.Update();
@@ -177,7 +177,7 @@ namespace GalneVia.View
 			for (int i = 0; i < arrName.Length; i++) 
 			{
 				name = arrName[i];
-				obj = (CObject)m_document.GetObject(name);
+				obj = m_document.GetObject(name);
 				m_ccUndoBuffer.Add(name, obj);
 			}
 			//...then remove it from the Document.
@@ -252,8 +252,8 @@ namespace GalneVia.View
 			for (int i = 0; i < arrName.Length; i++) 
 			{
 				name = arrName[i];
-				obj = (CObject)m_document.GetObject(name);
-				objClone = (CObject)obj.ShallowClone();
+				obj = m_document.GetObject(name);
+				objClone = obj.ShallowClone();
 				m_ccCopyBuffer.Add(name, objClone);
 				//for Bar Code Object's buffer
 				if (obj.Type == CObject.BarCode &&
@@ -353,7 +353,7 @@ namespace GalneVia.View
 			CObject obj;
 			for (int i = 0; i < objCount; i++)
 			{
-				obj = (CObject)m_document.GetObject(i);
+				obj = m_document.GetObject(i);
 				if (obj == null)
 				{
 					continue;
@@ -394,7 +394,7 @@ namespace GalneVia.View
 					}
 				}
 				
-				m_tracker.SetTracker(rect, (object)(arrTagList[0]));
+				m_tracker.SetTracker(rect, arrTagList[0]);
 				m_tracker.TrackerOn = true;
 				m_tracker.Update();
 			}
@@ -517,7 +517,7 @@ namespace GalneVia.View
 		//---------------------------------------------
 		private CObject GetObject(int index)
 		{
-			return (CObject)m_document.GetObject(index);
+			return m_document.GetObject(index);
 		}
 		//---------------------------------------------
 		private CObject GetObjectByTracker()
@@ -525,7 +525,7 @@ namespace GalneVia.View
 			CObject obj = null;
 			if (m_tracker.Tag != null)
 			{
-				obj = (CObject)GetObject((int)(m_tracker.Tag));
+				obj = GetObject((int)(m_tracker.Tag));
 			}
 			return obj;
 		}
@@ -634,7 +634,7 @@ namespace GalneVia.View
 			{
 				//from last object...
 				index = objCount - 1 - i;
-				obj = (CObject)m_document.GetObject(index);
+				obj = m_document.GetObject(index);
 				if (obj == null)
 				{
 					continue;
@@ -756,7 +756,7 @@ namespace GalneVia.View
 		//---------------------------------------------
 		private void AddSelect(int index)
 		{
-			CObject obj = (CObject)m_document.GetObject(index);
+			CObject obj = m_document.GetObject(index);
 			if (obj == null)
 			{
 				return;
