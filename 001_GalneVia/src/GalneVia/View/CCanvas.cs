@@ -574,24 +574,24 @@ namespace GalneVia.View
 		{
 			//represetn client Rectangle according to CObect...
 			//do not convert width and height twice for accuracy
-			double flagXHexa, flagYHexa, 
-				flagXHexaPlusW, flagYHexaPlusH;
+			double pageXHexa, pageYHexa, 
+				pageXHexaPlusW, pageYHexaPlusH;
 
 			double clientLeft = rect.X;
 			double clientTop = rect.Y;
 			double clientRight = clientLeft + rect.Width;
 			double clientBottom = clientTop + rect.Height;
 			m_viewer.ClientToPage(clientLeft, clientTop,
-				out flagXHexa, out flagYHexa);
+				out pageXHexa, out pageYHexa);
 			m_viewer.ClientToPage(clientRight, clientBottom,  
-				out flagXHexaPlusW, out flagYHexaPlusH);
+				out pageXHexaPlusW, out pageYHexaPlusH);
 			
-			x = flagXHexa;
-			y = flagYHexa;
+			x = pageXHexa;
+			y = pageYHexa;
 
 			//width and height must be get as below...
-			w = flagXHexaPlusW - flagXHexa;
-			h = flagYHexaPlusH - flagYHexa;
+			w = pageXHexaPlusW - pageXHexa;
+			h = pageYHexaPlusH - pageYHexa;
 		}
 		//---------------------------------------------
 		private void ToPageRect(Rectangle rect, out double x, out double y)
