@@ -1382,8 +1382,7 @@ namespace GalneVia.View
 		/// <returns></returns>
 		private Rectangle CloneRect(Rectangle rc)
 		{
-			Rectangle pRect = new Rectangle(rc.X, rc.Y, rc.Width, rc.Height);
-			return pRect;
+			return new Rectangle(rc.X, rc.Y, rc.Width, rc.Height);
 		}
         #endregion
 

@@ -67,9 +67,7 @@ namespace GalneVia.View
 			int w = pt2.X - pt.X + 1;
 			int h = pt2.Y - pt.Y + 1;
 		
-			Rectangle rect2 = new Rectangle(pt.X, pt.Y, w, h);
-
-			return rect2;
+			return new Rectangle(pt.X, pt.Y, w, h);
 		}
 		#endregion
 		
