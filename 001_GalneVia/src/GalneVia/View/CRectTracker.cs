@@ -587,13 +587,13 @@ namespace GalneVia.View
 				if(IsMultiSelection())
 				{
 					//마지막 rect만 handle을 그린다
-					int nNoHandleMask = MakeHandleMask( 1, 1, 1, 1, 0,
+					int nCornerHandleMask = MakeHandleMask( 1, 1, 1, 1, 0,
 											0, 0, 0, 0);
 					int nRectCount = m_arrRectList.Count;
 					for( int i = 0 ; i < nRectCount ; i++ )
 					{
 						DrawTracker( g, (Rectangle)m_arrRectList[i],
-							nNoHandleMask, (i==nRectCount-1));
+							nCornerHandleMask, (i==nRectCount-1));
 					}
 				}
 				else
