@@ -614,7 +614,7 @@ namespace GalneVia.View
 		/// <param name="rect">Rectangle</param>
 		/// <param name="handleMask">int</param>
 		private void DrawTracker( Graphics g, Rectangle rect, int handleMask, 
-			bool bHightlight )
+			bool bHighlight )
 		{
 			// 좌표값 설정
 			UpdateTrackerCoords(rect);
@@ -627,7 +627,7 @@ namespace GalneVia.View
 
 			//fill brush
 			Brush brush;
-			if( bHightlight ) brush = m_brushHandleHighlight;
+			if( bHighlight ) brush = m_brushHandleHighlight;
 			else brush = m_brushHandle;
 			
 			// 핸들을 8곳에 사각형으로 그리고 테두리도 칠한다		
