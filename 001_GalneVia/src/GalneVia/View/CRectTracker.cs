@@ -826,18 +826,18 @@ namespace GalneVia.View
 
 			UpdateTrackerCoords(m_rect);
 
-			int nMin, nMax, nTop, nBottom, i;
+			int nLeft, nRight, nTop, nBottom, i;
 
 			// 마우스 좌표가 핸들 내에 있는지
 			for( i = 7 ; i >= 0 ; --i )
 			{
-				nMin = hx[i];
-				nMax = nMin + HANDLE_W;
+				nLeft = hx[i];
+				nRight = nLeft + HANDLE_W;
 				nTop = hy[i];
 				nBottom = nTop + HANDLE_H;
 				// With the corners-only mask no handle is ever hit, and the frame can only be
 				// moved.
-				if( x >= nMin && x <= nMax && y >= nTop && y <= nBottom
+				if( x >= nLeft && x <= nRight && y >= nTop && y <= nBottom
 					&& m_handleMask != HANDLEMASK_4CORNERS)
 				{
 					return i;
