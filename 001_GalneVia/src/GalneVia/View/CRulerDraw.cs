@@ -138,8 +138,8 @@ namespace GalneVia.View
 					// Write full number
 					ismall += tickmarks;
 					imedium += numMedium;
-					int cc = ismall/ tickmarks;
-					g.DrawString(cc.ToString(),
+					int unitNumber = ismall/ tickmarks;
+					g.DrawString(unitNumber.ToString(),
 						m_font, m_brush,ptX + LETTER_OFFSET, SMALL_TICK_HEIGHT, m_stringFormat);
 				}
 				else if(i - imedium == numMedium)
@@ -189,8 +189,8 @@ namespace GalneVia.View
 					// Write full number
 					ismall += tickmarks;
 					imedium += numMedium;
-					int cc = ismall/ tickmarks;
-					DrawRotateText(g, cc.ToString(), 
+					int unitNumber = ismall/ tickmarks;
+					DrawRotateText(g, unitNumber.ToString(), 
 						SMALL_TICK_HEIGHT, ptY + LETTER_OFFSET);
 				}
 				else if(i - imedium == numMedium )
