@@ -250,14 +250,14 @@ namespace GalneVia.View
 				return;
 
 			Font font = new Font("Arial", 7);
-			System.Drawing.Brush  _brush;
+			System.Drawing.Brush  brush;
 			StringFormat sf;
-			_brush  = new SolidBrush(Color.Black);
+			brush  = new SolidBrush(Color.Black);
 			sf = new StringFormat();
 			sf.Alignment = StringAlignment.Center;
 
 			m_stringFormat = sf;
-			m_brush = _brush;
+			m_brush = brush;
 			m_font = font;
 		}
 	}
