@@ -13,7 +13,7 @@ namespace GalneVia.Doc
     public const string MTHD_SEP_LEFT = "(";
     public const string MTHD_SEP_RIGHT = ")";
     public const string CSHARP_LINE_SEP = ";";
-    public static string DQ = ""+((char)34);
+    public static string DQ = ""+chDQ;
     public const string DOCNAME = "doc";
 
     public const char chTAB = (char)9;
@@ -23,9 +23,9 @@ namespace GalneVia.Doc
     public const char chACK = (char)6;
     public const char chNAK = (char)21;
     public const char chSYN = (char)22;
-    private static string ACK = ""+((char)6);
-    private static string NAK = ""+((char)21);
-    private static string SYN = ""+((char)22);
+    private static string ACK = ""+chACK;
+    private static string NAK = ""+chNAK;
+    private static string SYN = ""+chSYN;
     public static string NUL = "";
 
 		/// <summary>
@@ -38,13 +38,13 @@ namespace GalneVia.Doc
 				s = Util.CStringUtil.ReplaceString( s, ""+chCR, CCD.NUL );
 			}
 			if ( s.IndexOf(CCD.chLF) != -1 ) {
-				s = s.Replace( CCD.chLF, (char)6 );
+				s = s.Replace( CCD.chLF, CCD.chACK );
 			}
 			if ( s.IndexOf(CCD.chDQ) != -1 ) {
-				s = s.Replace( CCD.chDQ, (char)21 );
+				s = s.Replace( CCD.chDQ, CCD.chNAK );
 			}
 			if ( s.IndexOf(CCD.chTAB) != -1 ) {
-				s = s.Replace( CCD.chTAB, (char)22 );
+				s = s.Replace( CCD.chTAB, CCD.chSYN );
 			}
 			return s;
 		}
@@ -55,14 +55,14 @@ namespace GalneVia.Doc
 		/// </summary>
 		public static string ReplaceTokens( string s )
 		{
-			if ( s.IndexOf((char)6) != -1 ) {
-				s = s.Replace( (char)6, CCD.chLF );
+			if ( s.IndexOf(CCD.chACK) != -1 ) {
+				s = s.Replace( CCD.chACK, CCD.chLF );
 			}
-			if ( s.IndexOf((char)21) != -1 ) {
-				s = s.Replace( (char)21, CCD.chDQ );
+			if ( s.IndexOf(CCD.chNAK) != -1 ) {
+				s = s.Replace( CCD.chNAK, CCD.chDQ );
 			}
-			if ( s.IndexOf((char)22) != -1 ) {
-				s = s.Replace( (char)22, CCD.chTAB );
+			if ( s.IndexOf(CCD.chSYN) != -1 ) {
+				s = s.Replace( CCD.chSYN, CCD.chTAB );
 			}
 			return s;
 		}
