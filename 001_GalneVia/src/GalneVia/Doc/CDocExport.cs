@@ -103,13 +103,13 @@ namespace GalneVia.Doc
 				obj = (CObject)objectList.GetObjectKeywordValue(strObj, "secData", "keyObject");
 				if(obj==null) continue;
 
-				if(obj.Type == 15 || obj.Type == 51) 
+				if(obj.Type == CObject.IMAGE || obj.Type == CObject.FILE) 
 				{
 					SaveMemFile(obj, nPage);
 				}
 				s = ObjectToString(obj);
 				if(obj.Data.Length==0 
-					&& (obj.Type==21||obj.Type==26)) continue;
+					&& (obj.Type==CObject.TEXT||obj.Type==CObject.TABLE)) continue;
 				AddToCollection(ToMethodString("AddObject", s));
 			}
 		}

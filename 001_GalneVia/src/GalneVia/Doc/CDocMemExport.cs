@@ -88,7 +88,7 @@ namespace GalneVia.Doc
 		public byte[] GetDocumentBuffer(SelvaNex.AceView.Document document, CDoc clsDoc, byte[] pScriptBuffer) 
 		{
 			CMemStream stream = new CMemStream();
-			AddMemFile(stream, NAM_AceScript, 53, NAM_AceScriptFile, pScriptBuffer, 0);
+			AddMemFile(stream, NAM_AceScript, CObject.SCRIPT, NAM_AceScriptFile, pScriptBuffer, 0);
 			
 			AddMemFilesForDocument(stream, document, clsDoc);
 			
@@ -166,8 +166,8 @@ namespace GalneVia.Doc
 				obj = (CObject)objectList.GetObjectKeywordValue(strObj, "secData", "keyObject");
 				if(obj != null) 
 				{
-					if(((obj.Type == 51)||(obj.Type == 15)
-						||(obj.Type == 52))) 
+					if(((obj.Type == CObject.FILE)||(obj.Type == CObject.IMAGE)
+						||(obj.Type == CObject.META))) 
 					{
 						AddMemFileForObject(stream, obj, nPage);
 					}
