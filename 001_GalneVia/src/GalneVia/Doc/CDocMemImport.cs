@@ -30,12 +30,12 @@ namespace GalneVia.Doc
 			CMemStream memStream = new CMemStream();
 			document.Clear();
 			if(!DocumentFileToBuffer(filename, memStream)) return false;
-			long outBeadersByteSize;
+			long outHeadersByteSize;
 			Collection outBufferSizes;
 			byte[] buf = memStream.GetBuffer();
-			if(!GetDocumentHeaderInfo(buf, out outBeadersByteSize, out outBufferSizes)) return false;
+			if(!GetDocumentHeaderInfo(buf, out outHeadersByteSize, out outBufferSizes)) return false;
 			
-			Collection colAttach = BufferToCollection(buf, outBeadersByteSize, outBufferSizes);
+			Collection colAttach = BufferToCollection(buf, outHeadersByteSize, outBufferSizes);
 			if(!LoadScriptBuffer((byte[])colAttach.Item(0), document, clsDoc)) return false;
 			SetBuffersToObjects(colAttach, document, clsDoc);
 						
@@ -62,9 +62,9 @@ namespace GalneVia.Doc
 			stream.SetBuffer(outBuffer);
 			return true;
 		}
-		private bool GetDocumentHeaderInfo(byte[] buffer, out long outBeadersByteSize, out Collection outBufferSizes) 
+		private bool GetDocumentHeaderInfo(byte[] buffer, out long outHeadersByteSize, out Collection outBufferSizes) 
 		{
-			outBeadersByteSize = 0;
+			outHeadersByteSize = 0;
 			outBufferSizes = null;
 			long headerSize = GetBufferHeaderSize(buffer);
 			string headerString = GetBufferHeaderString(buffer, headerSize); //바이너리->텍스트
@@ -73,7 +73,7 @@ namespace GalneVia.Doc
 
 			string strBufferSizes = CString.GetPartBetween(headerString, "Content-Disposition:", "\r\n");
 			outBufferSizes = CString.StringToStringCollection(strBufferSizes.Trim(),",");
-			outBeadersByteSize = headerSize;
+			outHeadersByteSize = headerSize;
 			return true;
 		}
 		private string GetBufferHeaderString(byte[] buffer, long nHeaderSize) 
