@@ -330,9 +330,7 @@ namespace GalneVia.Doc
 		private Color ToColor(string v) 
 		{
 			int[] aColor = CDrawProperty.StringToColor(v);
-			Color color;
-			color = Color.FromArgb(aColor[0], aColor[1], aColor[2]);
-			return color;
+			return Color.FromArgb(aColor[0], aColor[1], aColor[2]);
 		}
 	}
 }
