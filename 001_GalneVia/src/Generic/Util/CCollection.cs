@@ -16,17 +16,17 @@ namespace Generic.Util
 
     public class CCollection
     {
-        private System.Collections.Hashtable m_vector;
+        private System.Collections.Hashtable m_map;
         /// <summary>
-        /// m_map keeps key order for index access, and the Hashtable gives the key lookup; both
+        /// m_keyList keeps key order for index access, and the Hashtable gives the key lookup; both
         /// must be changed together.
         /// </summary>
-        private System.Collections.Specialized.StringCollection m_map;
+        private System.Collections.Specialized.StringCollection m_keyList;
 
         public CCollection()
         {
-            m_vector = new System.Collections.Hashtable();
-            m_map = new System.Collections.Specialized.StringCollection();
+            m_map = new System.Collections.Hashtable();
+            m_keyList = new System.Collections.Specialized.StringCollection();
         }
 
         private Object ToString(Object obj)
@@ -46,17 +46,17 @@ namespace Generic.Util
 
         public void Clear()
         {
+            m_keyList.Clear();
             m_map.Clear();
-            m_vector.Clear();
         }
 
         public void Remove(int index)
         {
             try
             {
-                String key = m_map[index];
-                m_map.RemoveAt(index);
-                m_vector.Remove(key);
+                String key = m_keyList[index];
+                m_keyList.RemoveAt(index);
+                m_map.Remove(key);
             }
             catch
             {
@@ -69,8 +69,8 @@ namespace Generic.Util
             {
                 // StringCollection.Remove drops only the first matching key, which is enough
                 // because Add refuses duplicates.
+                m_keyList.Remove(key);
                 m_map.Remove(key);
-                m_vector.Remove(key);
             }
             catch
             {
@@ -82,8 +82,8 @@ namespace Generic.Util
         {
             // A duplicate key is ignored and the existing value is kept.
             if (Exists(key)) return;
-            m_map.Add(key);
-            m_vector.Add(key, objValue);
+            m_keyList.Add(key);
+            m_map.Add(key, objValue);
         }
 
         public void Insert(String key, Object objValue, int index)
@@ -91,15 +91,15 @@ namespace Generic.Util
             // The index must already exist, so this cannot append; with a key already present,
             // Hashtable.Add throws before the key list changes.
             if (!Exists(index)) return;
-            m_vector.Add(key, objValue);
-            m_map.Insert(index, key);
+            m_map.Add(key, objValue);
+            m_keyList.Insert(index, key);
         }
 
         public int Count
         {
             get
             {
-                return m_map.Count;
+                return m_keyList.Count;
             }
         }
 
@@ -108,7 +108,7 @@ namespace Generic.Util
             if (key == null) return null;
             try
             {
-                return m_vector[key];
+                return m_map[key];
             }
             catch
             {
@@ -121,8 +121,8 @@ namespace Generic.Util
             if (!Exists(index)) return null;
             try
             {
-                String key = m_map[index];
-                return m_vector[key];
+                String key = m_keyList[index];
+                return m_map[key];
             }
             catch
             {
@@ -133,12 +133,12 @@ namespace Generic.Util
         public bool Exists(String key)
         {
             if (key == null) return false;
-            return m_vector.Contains(key);
+            return m_map.Contains(key);
         }
 
         public bool Exists(int index)
         {
-            if (index >= 0 && index < m_map.Count)
+            if (index >= 0 && index < m_keyList.Count)
             {
                 return true;
             }
@@ -151,7 +151,7 @@ namespace Generic.Util
             if (!Exists(index)) return "";
             try
             {
-                return m_map[index];
+                return m_keyList[index];
             }
             catch
             {
@@ -163,7 +163,7 @@ namespace Generic.Util
         {
             if (Exists(key))
             {
-                m_vector[key] = objValue;
+                m_map[key] = objValue;
             }
         }
 
@@ -171,8 +171,8 @@ namespace Generic.Util
         {
             if (Exists(index))
             {
-                String key = m_map[index];
-                m_vector[key] = objValue;
+                String key = m_keyList[index];
+                m_map[key] = objValue;
             }
         }
 
