@@ -528,19 +528,17 @@ namespace Generic.Util
         /// </summary>
         static string[] ParseString1(string s, string token)
         {
-            string E = "";
-            string C = s;
-            string[] v;
+            string before = "";
+            string after = s;
 
-            int t = s.IndexOf( token );
+            int index = s.IndexOf( token );
 
-            if(t >= 0) {
-               if(t > 0)
-                  E = s.Substring(0, t);
-               C = s.Substring( t + token.Length);
+            if(index >= 0) {
+               if(index > 0)
+                  before = s.Substring(0, index);
+               after = s.Substring( index + token.Length);
             }
-            v = new string[2] {E, C};
-            return v;
+            return new string[2] {before, after};
         }
         public  static string  ParseString1(string str, string token, out string remain)
         {
