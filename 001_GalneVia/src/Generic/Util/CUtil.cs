@@ -749,7 +749,7 @@ namespace Generic.Util
            if(data.Length == 0)
                return "";
 
-           return data.Substring(0, (int)count);
+           return data.Substring(0, count);
        }
        /// <summary>
        /// If count exceeds the length, the whole string is returned.
@@ -760,7 +760,7 @@ namespace Generic.Util
            if(start < 0) {
                return  data;
            }
-           return data.Substring(start, (int)count);
+           return data.Substring(start, count);
        }
 
        /// <summary>
@@ -773,7 +773,7 @@ namespace Generic.Util
             string part = "";
             int nIndex = data.LastIndexOf(token);
             if(nIndex >= 0) {
-               int nLen1 = (int)nIndex;
+               int nLen1 = nIndex;
                // Length after the token: for "a.b.c" it is 5 - 1 - 3 = 1.
                int nLen2 = data.Length - token.Length - nLen1; 
                part = Left(data, nLen1);
@@ -908,7 +908,7 @@ namespace Generic.Util
        /// </summary>
        public static string ChopLeft(string data, int length)
        {
-           int start = data.Length - (int)length;
+           int start = data.Length - length;
            if( start > 0 ) {
                return Right(data, start);
            }
