@@ -142,7 +142,7 @@ namespace Generic.Util
 		        if (nx < 0.000001) {
 			        if (y > 0.0) a = -1.5707963267948966; else a = 1.5707963267948966;
 		        } else {
-			        a = (double) Math.Atan(ny/nx);
+			        a = Math.Atan(ny/nx);
 			        if (x >= 0.0  &&  y <= 0.0) 				// (+)
 				        a = a; 						// no change
 			        else if (x <= 0.0  &&  y <= 0.0) 			// (-)
@@ -192,7 +192,7 @@ namespace Generic.Util
 		        if (y > 0.0) a = -1.5707963267948966;
 		        else a = 1.5707963267948966;
 	        } else {
-		        a = (double) Math.Atan(ny/nx);
+		        a = Math.Atan(ny/nx);
 		        if (x >= 0.0  &&  y <= 0.0) 					// (+)
 			        a = a; 						// no change
 		        else if (x <= 0.0  &&  y <= 0.0) 				// (-)
