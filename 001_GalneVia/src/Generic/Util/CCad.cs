@@ -140,20 +140,20 @@ namespace Generic.Util
 		        r = Math.Sqrt((x*x) + (y*y));
 		        // Calculate a
 		        if (nx < 0.000001) {
-			        if (y > 0.0) a = -1.5707963267948966; else a = 1.5707963267948966;
+			        if (y > 0.0) a = -Math.PI/2; else a = Math.PI/2;
 		        } else {
 			        a = Math.Atan(ny/nx);
 			        if (x >= 0.0  &&  y <= 0.0) 				// (+)
 				        a = a; 						// no change
 			        else if (x <= 0.0  &&  y <= 0.0) 			// (-)
-				        a = 3.1415926535897932 - a;
+				        a = Math.PI - a;
 			        else if (x <= 0.0  &&  y >= 0.0)				// (-)
-				        a = 3.1415926535897932 + a;
+				        a = Math.PI + a;
 			        else if (x >= 0.0  &&  y >= 0.0) 			// (+)
 				        a = -a;
 		        }
 		        // Calculate trans_a
-		        trans_a = a + (3.1415926535897932 * objectRotation/180.0);
+		        trans_a = a + (Math.PI * objectRotation/180.0);
 		        u =  r * Math.Cos(trans_a);
 		        // v is negated to match the flipped y axis.
 		        v = -(r * Math.Sin(trans_a));
@@ -189,21 +189,21 @@ namespace Generic.Util
 	        if (ny < 0.0) ny = -ny;
 
 	        if (nx < 0.000001) {
-		        if (y > 0.0) a = -1.5707963267948966;
-		        else a = 1.5707963267948966;
+		        if (y > 0.0) a = -Math.PI/2;
+		        else a = Math.PI/2;
 	        } else {
 		        a = Math.Atan(ny/nx);
 		        if (x >= 0.0  &&  y <= 0.0) 					// (+)
 			        a = a; 						// no change
 		        else if (x <= 0.0  &&  y <= 0.0) 				// (-)
-			        a = 3.1415926535897932 - a;
+			        a = Math.PI - a;
 		        else if (x <= 0.0  &&  y >= 0.0) 				// (-)
-			        a = 3.1415926535897932 + a;
+			        a = Math.PI + a;
 		        else if (x >= 0.0  &&  y >= 0.0) 				// (+)
 			        a = -a;
 	        }
 
-	        a = 180.0 * a/3.1415926535897932;
+	        a = 180.0 * a/Math.PI;
 
 	        return a;
         }
