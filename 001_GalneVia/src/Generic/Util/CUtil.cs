@@ -1016,22 +1016,22 @@ namespace Generic.Util
             if(val == null)
                 return null;
 
-            string typeName = ToStr(val);
+            string text = ToStr(val);
             string name     = val.GetType().Name;
             if(name == "Int32")
-        		return ToInteger(typeName);
+        		return ToInteger(text);
             if(name == "Int64")
-                return  ToLong(typeName);
+                return  ToLong(text);
             if(name == "Boolean")
-                return  ToBoolean(typeName);	
+                return  ToBoolean(text);	
             if(name == "Double")
-                return  ToDouble(typeName);	  
+                return  ToDouble(text);	  
 
             if(name == "Single")
-               return  ToFloat(typeName, 0);
+               return  ToFloat(text, 0);
             
           if(name == "String")
-              return typeName;
+              return text;
           
           return val;
        }
