@@ -441,11 +441,11 @@ namespace Generic.Util
 
       internal  static string GetTextFromResourceOrFile(Type resourceObjectType, string path)
       {
-          Stream reader = GetStreamFromResourceOrFile(resourceObjectType, path);
-          if(reader == null)
+          Stream stream = GetStreamFromResourceOrFile(resourceObjectType, path);
+          if(stream == null)
               return "";
 
-          return GetStringFromStream(reader);
+          return GetStringFromStream(stream);
       }	
 
       /// <summary>
