@@ -638,17 +638,17 @@ namespace Generic.Util
        public static string GetStringItem(string sIn, string token, int index)
        {
            string item = "";
-           StringCollection L = StringToList(sIn, token);
-           int count = L.Count;
+           StringCollection itemList = StringToList(sIn, token);
+           int count = itemList.Count;
            if(count > 0 && index >= 0 && index <= (count - 1)) {
-                item = L[index];
+                item = itemList[index];
            }
            return item;
        }
        public static bool StringItemExists(string sIn, string token, string key)
        {
-           CCollection L = StringToKeyCollection(sIn, token);
-           return L.Exists(key);
+           CCollection keys = StringToKeyCollection(sIn, token);
+           return keys.Exists(key);
        }
 
        public static string GetKeyValue(string attrib, string key)
