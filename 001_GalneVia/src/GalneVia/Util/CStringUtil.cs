@@ -30,7 +30,6 @@ namespace GalneVia.Util
 		/// </summary>
 		public static string[]	ParseString1(string s,string token)
 		{
-			string[]		retString;
 			string[]		s1 = new string[2];
 			int				index;
 			string			s_found = "";
@@ -46,9 +45,7 @@ namespace GalneVia.Util
 			s1[0] = s_found;
 			s1[1] = s_remain;
 
-			retString = s1;
-
-			return retString;
+			return s1;
 		}
 
 		public static string ParseString1(string str, string token, out string remain)
@@ -66,14 +63,10 @@ namespace GalneVia.Util
 		/// </summary>
 		public static string[]	ParseString(string s,string token1,string token2)
 		{
-			string[]	s_out;
-
 			string[]	s1 = ParseString1(s,token1);
 			string[]	s2 = ParseString1(s1[1],token2);
 
-			s_out = s2;
-
-			return s_out;
+			return s2;
 		}
 
 		public static string ParseString(string str, string token1, string token2, out string remain)

@@ -555,8 +555,7 @@ namespace Generic.Util
         public static string[] ParseString(string s, string token1, string token2)
         {
             string[] vv1 = ParseString1(s, token1);
-            string[] vv2 = ParseString1(vv1[1], token2);;
-            return vv2;
+            return ParseString1(vv1[1], token2);
         }
         public  static string ParseString(string str, string token1, string token2, out string remain)
         {
