@@ -33,8 +33,7 @@ namespace Generic.Util
                 return null;
             }
 
-            Graphics graph = Graphics.FromImage(bitmap);
-            return graph;
+            return Graphics.FromImage(bitmap);
         }
 
         internal static void DrawBitmap(Graphics g, Bitmap bitmap, int x, int y)
@@ -47,8 +46,7 @@ namespace Generic.Util
         internal static Bitmap CopyBitmap(Bitmap bitmap)
         {
             // Here caller must clean them all up when finished.
-            Bitmap bmpCopy = new Bitmap(bitmap);
-            return bmpCopy;
+            return new Bitmap(bitmap);
         }
 
         internal static Bitmap CutBitmap(Bitmap bitmap, int x, int y, int w, int h)
@@ -75,14 +73,12 @@ namespace Generic.Util
         internal static Bitmap ResizeBitmap(Bitmap bitmap, int w, int h)
         {
             // Here caller must clean them all up when finished.
-            Bitmap bmpCopy = new Bitmap(bitmap, w, h);
-            return bmpCopy;
+            return new Bitmap(bitmap, w, h);
         }
 
         internal static Bitmap LoadBitmap(string filename)
         {
-            Bitmap bitmap = new Bitmap(filename);
-            return bitmap;
+            return new Bitmap(filename);
         }
 
         internal static Bitmap LoadBitmapFromStream(System.IO.Stream stream)
@@ -93,8 +89,7 @@ namespace Generic.Util
             }
             try
             {
-                Bitmap bitmap = new Bitmap(stream);
-                return bitmap;
+                return new Bitmap(stream);
             }
             catch (Exception exception)
             {

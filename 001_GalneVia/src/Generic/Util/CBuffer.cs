@@ -34,11 +34,9 @@ namespace Generic.Util
 
         public static System.Text.Encoding GetEncoding()
         {
-            System.Text.Encoding encode;
             // UTF-16 little-endian, two bytes per character, so every string and byte helper here
             // depends on this encoding.
-            encode = System.Text.Encoding.Unicode;
-            return encode;
+            return System.Text.Encoding.Unicode;
         }
 
         public static string BufferToString(Byte[] buffer)
@@ -48,16 +46,13 @@ namespace Generic.Util
                 return "";
             }
             System.Text.Encoding encode = GetEncoding();
-            String str = encode.GetString(buffer);
-
-            return str;
+            return encode.GetString(buffer);
         }
 
         public static byte[] StringToBuffer(string data)
         {
             System.Text.Encoding encode = GetEncoding();
-            byte[] buffer = encode.GetBytes(data);
-            return buffer;
+            return encode.GetBytes(data);
         }
         // MS Unicode to Ascii
 

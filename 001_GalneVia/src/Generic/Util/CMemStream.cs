@@ -179,8 +179,7 @@ namespace Generic.Util
                 // show up in the output.
                 pNewBuffer = buf;
             }
-            CMemObj pNewObj = new CMemObj(pNewBuffer, size, position);
-            return pNewObj;
+            return new CMemObj(pNewBuffer, size, position);
         }
 
         // Long buffer size, make the buffer out to be huge - overflow
