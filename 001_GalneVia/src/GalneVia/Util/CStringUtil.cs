@@ -583,9 +583,7 @@ namespace GalneVia.Util
 		{
 			try
 			{
-				double val = Convert.ToDouble(strValue);
-
-				return val;
+				return Convert.ToDouble(strValue);
 			}	
 			catch(Exception e)
 			{	string	msg = e.Message;
@@ -597,9 +595,7 @@ namespace GalneVia.Util
 		{
 			try
 			{
-				float val = (float)Convert.ToDouble(strValue);
-
-				return val;
+				return (float)Convert.ToDouble(strValue);
 			}	
 			catch(Exception e)
 			{	string	msg = e.Message;
@@ -611,9 +607,7 @@ namespace GalneVia.Util
 		{
 			try
 			{
-				int val = Convert.ToInt32(strValue);
-
-				return val;
+				return Convert.ToInt32(strValue);
 			}	
 			catch(Exception e)
 			{	string	msg = e.Message;

@@ -21,8 +21,7 @@ namespace Generic.Util
        internal static float StringToFloat(string strValue, float defaultVal)
        {
           try {
-              float num = (float)Convert.ToDouble(strValue);
-              return num;
+              return (float)Convert.ToDouble(strValue);
           }
           catch(Exception e) {
               string msg = e.Message;
@@ -32,8 +31,7 @@ namespace Generic.Util
       internal static double StringToDouble(string strValue, double defaultVal)
       {
          try {
-             double num = Convert.ToDouble(strValue);
-             return num;
+             return Convert.ToDouble(strValue);
          }
          catch(Exception e) {
              string msg = e.Message;
@@ -47,8 +45,7 @@ namespace Generic.Util
       internal static int StringToInteger(string strValue, int defaultVal)
       {
          try {
-             int num = Convert.ToInt32(strValue);
-             return num;
+             return Convert.ToInt32(strValue);
          }
          catch(Exception e) {
              string msg = e.Message;
@@ -65,8 +62,7 @@ namespace Generic.Util
              if(strValue == "1")
                 return true;
          
-             bool b = Convert.ToBoolean(strValue);
-             return b;
+             return Convert.ToBoolean(strValue);
          }
          catch(Exception e) {
              string msg = e.Message;
@@ -383,8 +379,7 @@ namespace Generic.Util
       {
 
         try {
-            Stream stm = resourceObjectType.Assembly.GetManifestResourceStream(resourcePath);
-            return stm;
+            return resourceObjectType.Assembly.GetManifestResourceStream(resourcePath);
         }
         catch(Exception e) {
              string msg = e.Message;
@@ -398,8 +393,7 @@ namespace Generic.Util
              return null;
           
           try {
-             FileStream fs = new FileStream(filename, FileMode.Open, FileAccess.Read);
-             return fs;
+             return new FileStream(filename, FileMode.Open, FileAccess.Read);
           }
           catch(Exception e) {
              string msg = e.Message;
@@ -1084,8 +1078,7 @@ namespace Generic.Util
       public static long ToLong(string strValue, long defaultVal)
       { 
          try {
-             long num = Convert.ToInt64(strValue);
-             return num;
+             return Convert.ToInt64(strValue);
          }
          catch(Exception e) {
              string msg = e.Message;
@@ -1111,8 +1104,7 @@ namespace Generic.Util
          try {
              // The value goes through ToStr first, so null becomes "". Convert.ToInt32 fails on
              // "", and 0 or defaultVal is returned.
-             int num = Convert.ToInt32(ToStr(objVal));
-             return num;
+             return Convert.ToInt32(ToStr(objVal));
          }
          catch(Exception e) {
              string msg = e.Message;
@@ -1129,8 +1121,7 @@ namespace Generic.Util
       public static float ToFloat(string strValue, float defaultVal)
       {
          try {
-             float num = (float)Convert.ToDouble(strValue);
-             return num;
+             return (float)Convert.ToDouble(strValue);
          }
          catch(Exception e) {
               string msg = e.Message;
@@ -1147,8 +1138,7 @@ namespace Generic.Util
       public static double ToDouble(string strValue, double defaultVal)
       {
          try {
-             double num = Convert.ToDouble(strValue);
-             return num;
+             return Convert.ToDouble(strValue);
          }
          catch(Exception e) {
               string msg = e.Message;
@@ -1169,8 +1159,7 @@ namespace Generic.Util
              if(strValue == "1")
                  return true;
          
-             bool b = Convert.ToBoolean(strValue);
-             return b;
+             return Convert.ToBoolean(strValue);
          }
          catch(Exception e) {
              string msg = e.Message;
@@ -1200,8 +1189,7 @@ namespace Generic.Util
       public static int GetEnumValue(Type enumType, string strValueName)
       {
             try {
-                int resultValue = (int)Enum.Parse(enumType, strValueName);
-                return resultValue;
+                return (int)Enum.Parse(enumType, strValueName);
             }
              catch {
                 return -1;
