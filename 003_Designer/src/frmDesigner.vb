@@ -699,7 +699,7 @@ Public Class frmDesigner
         If data IsNot Nothing AndAlso data.GetDataPresent(DataFormats.Bitmap) Then
             Dim BMP As Bitmap = CType(data.GetData(DataFormats.Bitmap), Bitmap)
             'Get the object name
-            Dim strObj As String = GetUniqueObjectName(Document1, 15)
+            Dim strObj As String = GetUniqueObjectName(Document1, CObject.Types.Image)
             ' FileName is built from the object name; the image bytes are attached below
             ' through the Buffer property.
             Dim strAttr As String = "FileName=" + strObj + ".jpg"
