@@ -29,7 +29,7 @@ Public Class CPrint
             ' Converts the 1-based FromPage, which the dialog may have changed, back to a 0-based
             ' index.
             m_currentPrintPageIndex = pd.PrinterSettings.FromPage - 1
-            If document.Orientation = 1 Then
+            If document.Orientation = SelvaNex.AceView.PageOrientationEnum.Landscape Then
                 pd.DefaultPageSettings.Landscape = True
             End If
             pd.Print()

@@ -238,7 +238,7 @@ Public Class frmDesigner
             ' Both layouts give square cells of 50 units, since 750 / 15 = 1000 / 20 = 50. The
             ' landscape call swaps the size and the cell counts together, so change them in
             ' pairs to keep cells square.
-            If Document1.Orientation = 0 Then
+            If Document1.Orientation = PageOrientationEnum.Portrait Then
                 'Must Use a temp name for the grid object: any name cannot exist in the doc
                 'because the Document.GetObject() method will always fetch an object within
                 'the doc.  We must pass a grid object to the Document.RenderObject method.

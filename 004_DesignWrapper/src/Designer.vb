@@ -284,7 +284,7 @@ Public Class Designer
         If ((Not print) And m_bShowGrid) Then
 
             Dim gridObject As SelvaNex.AceView.CObject
-            If (Document1.Orientation = 0) Then
+            If (Document1.Orientation = SelvaNex.AceView.PageOrientationEnum.Portrait) Then
                 ' The grid is drawn on screen only, never when printing. 750/15 and 1000/20 both
                 ' give 50-unit square cells. Landscape swaps both the size and the cell counts, so
                 ' the cells stay 50 square.
@@ -853,7 +853,7 @@ Public Class Designer
             dlg.optCM.Checked = True
 
         End If
-        If Document1.Orientation = 0 Then
+        If Document1.Orientation = SelvaNex.AceView.PageOrientationEnum.Portrait Then
             dlg.optPortrait.Checked = True
         Else
             dlg.optLandscape.Checked = True
@@ -873,9 +873,9 @@ Public Class Designer
             If (dlg.optPortrait.Checked) Then
 
                 ' 0 is portrait and 1 is landscape, matching the grid choice in DrawPageBegin.
-                Document1.Orientation = 0
+                Document1.Orientation = SelvaNex.AceView.PageOrientationEnum.Portrait
             Else
-                Document1.Orientation = 1
+                Document1.Orientation = SelvaNex.AceView.PageOrientationEnum.Landscape
 
             End If
 
