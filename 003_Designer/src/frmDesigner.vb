@@ -656,7 +656,7 @@ Public Class frmDesigner
     Private Sub EditObject(ByVal name As String)
         'Edit an object and update the viewer if changes were made
 
-        Dim o As CObject = CType(Document1.GetObject(name), CObject)
+        Dim o As CObject = Document1.GetObject(name)
 
         'Display the current information in a dialog and allow the user to edit it
         Dim dlg As New frmEdit

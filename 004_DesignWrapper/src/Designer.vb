@@ -772,7 +772,7 @@ Public Class Designer
 
     Private Sub EditObject(ByVal name As String)
         Dim _object As SelvaNex.AceView.CObject
-        _object = CType(Document1.GetObject(name), SelvaNex.AceView.CObject)
+        _object = Document1.GetObject(name)
 
         Dim dlg As New frmEdit
         dlg.SetObject(_object)
