@@ -78,7 +78,6 @@ Public Class CPrint
         dlg.PrinterSettings = pd.PrinterSettings
         dlg.AllowSomePages = True
 
-        Dim nRetVal As System.Windows.Forms.DialogResult = dlg.ShowDialog()
-        Return nRetVal = Windows.Forms.DialogResult.OK
+        Return dlg.ShowDialog() = Windows.Forms.DialogResult.OK
     End Function
 End Class

@@ -181,8 +181,7 @@ Public Class frmEdit
     ''' </summary>
     Private Function RemoveAttribKey(ByVal strAttrib As String, ByVal key As String) As String
         Dim i As Integer
-        Dim sRet As String = strAttrib
-        Dim sTok() As String = sRet.Split(";"c)
+        Dim sTok() As String = strAttrib.Split(";"c)
         Dim sToken As String
         Dim sNew As String = ""
         For i = 0 To sTok.Length - 1
