@@ -495,9 +495,9 @@ Public Class frmDesigner
     End Sub
 
     Private Sub mnuEditDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditDelete.Click
-        Dim nSelects() As String = Viewer1.GetSelectedObjects
+        Dim selected() As String = Viewer1.GetSelectedObjects
         ' Does nothing when the selection is empty.
-        If nSelects.Length > 0 Then
+        If selected.Length > 0 Then
             'Prepare for updating the viewer
             Me.Cursor = Cursors.WaitCursor
             Viewer1.RemoveSelectedObjects()
@@ -618,21 +618,21 @@ Public Class frmDesigner
     End Sub
 
     Private Sub mnuFormatBringToFront_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFormatBringToFront.Click
-        Dim o() As String = Viewer1.GetSelectedObjects()
+        Dim selected() As String = Viewer1.GetSelectedObjects()
         ' Works on exactly one selected object; with none or several selected, nothing
         ' happens.
-        If o.Length <> 1 Then Exit Sub
+        If selected.Length <> 1 Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
-        Viewer1.BringToFront(o(0))
+        Viewer1.BringToFront(selected(0))
         Viewer1.Preview()
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub mnuFormatSendToBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFormatSendToBack.Click
-        Dim o() As String = Viewer1.GetSelectedObjects()
-        If o.Length <> 1 Then Exit Sub
+        Dim selected() As String = Viewer1.GetSelectedObjects()
+        If selected.Length <> 1 Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
-        Viewer1.SendToBack(o(0))
+        Viewer1.SendToBack(selected(0))
         Viewer1.Preview()
         Me.Cursor = Cursors.Default
     End Sub
@@ -641,12 +641,12 @@ Public Class frmDesigner
     Private Sub Viewer1_MouseEvent(ByVal sender As Object, ByVal mouseEventType As Integer, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Viewer1.MouseEvent
 
         Dim evt As SelvaNex.AceView.AceViewer.MouseEvents = CType(mouseEventType, SelvaNex.AceView.AceViewer.MouseEvents)
-        Dim nSelects() As String
+        Dim selected() As String
         Select Case evt
             Case SelvaNex.AceView.AceViewer.MouseEvents.DoubleClick
-                nSelects = Viewer1.GetSelectedObjects
+                selected = Viewer1.GetSelectedObjects
                 ' The edit dialog opens only when exactly one object is selected.
-                If nSelects.Length = 1 Then EditObject(nSelects(0))
+                If selected.Length = 1 Then EditObject(selected(0))
         End Select
 
     End Sub
