@@ -702,15 +702,15 @@ Public Class frmDesigner
             Dim strObj As String = GetUniqueObjectName(Document1, CObject.Types.Image)
             ' FileName is built from the object name; the image bytes are attached below
             ' through the Buffer property.
-            Dim strAttr As String = "FileName=" + strObj + ".jpg"
-            Dim [cObj] As CObject = Document1.NewObject(strObj, CObject.Types.Image, 100, 100, 200, 100, strAttr, "", "")
+            Dim strText As String = "FileName=" + strObj + ".jpg"
+            Dim obj As CObject = Document1.NewObject(strObj, CObject.Types.Image, 100, 100, 200, 100, strText, "", "")
 
             Dim ms As New MemoryStream
             BMP.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
-            [cObj].SetMemProperty("Buffer", ms.GetBuffer())
+            obj.SetMemProperty("Buffer", ms.GetBuffer())
 
-            Document1.UpdateObject([cObj])
-            Document1.AddObject([cObj])
+            Document1.UpdateObject(obj)
+            Document1.AddObject(obj)
             Viewer1.Preview()
 
             Viewer1.SelectObject(strObj)
