@@ -240,34 +240,34 @@ Public Class Designer
     ''' giving e.g. "Object4".
     ''' </summary>
     Private Function GetUniqueObjectName(ByVal doc As SelvaNex.AceView.Document, ByVal nType As Integer) As String
-        Dim name As String
+        Dim prefix As String
 
         Select Case nType
             Case SelvaNex.AceView.CObject.Types.[String]
-                name = "str"
+                prefix = "str"
             Case SelvaNex.AceView.CObject.Types.Text
-                name = "txt"
+                prefix = "txt"
             Case SelvaNex.AceView.CObject.Types.Table
-                name = "tbl"
+                prefix = "tbl"
             Case SelvaNex.AceView.CObject.Types.Image
-                name = "pic"
+                prefix = "pic"
             Case SelvaNex.AceView.CObject.Types.HorzLine
-                name = "hln"
+                prefix = "hln"
             Case SelvaNex.AceView.CObject.Types.VertLine
-                name = "vln"
+                prefix = "vln"
             Case SelvaNex.AceView.CObject.Types.Rectangle
-                name = "rct"
+                prefix = "rct"
             Case SelvaNex.AceView.CObject.Types.Ellipse
-                name = "elp"
+                prefix = "elp"
             Case SelvaNex.AceView.CObject.Types.Custom
-                name = "cus"
+                prefix = "cus"
         End Select
 
         Dim counter As Integer = doc.GetObjectCount() + 1
-        Dim uniq As String = name & "Object" & CStr(counter)
+        Dim uniq As String = prefix & "Object" & CStr(counter)
         While doc.GetObjectIndex(uniq) <> -1
             counter = counter + 1
-            uniq = name & "Object" & CStr(counter)
+            uniq = prefix & "Object" & CStr(counter)
         End While
         Return uniq
     End Function
@@ -352,8 +352,8 @@ Public Class Designer
 
 
     Public Sub FileOpen()
-        Dim doc As String = GetFileFromDialog(DOCUMENT_FILTER, True)
-        If (doc = "") Then
+        Dim filename As String = GetFileFromDialog(DOCUMENT_FILTER, True)
+        If (filename = "") Then
             Return
         End If
 
@@ -361,12 +361,12 @@ Public Class Designer
 
         ' The extension test is case-sensitive. A name ending in neither ".txt" nor ".avd" is not
         ' loaded and not recorded as the current file.
-        If doc.EndsWith(".txt") Then
-            Document1.LoadScript(doc)
-            Me.UpdateFileName(doc)
-        ElseIf doc.EndsWith(".avd") Then
-            Document1.LoadDocument(doc)
-            Me.UpdateFileName(doc)
+        If filename.EndsWith(".txt") Then
+            Document1.LoadScript(filename)
+            Me.UpdateFileName(filename)
+        ElseIf filename.EndsWith(".avd") Then
+            Document1.LoadDocument(filename)
+            Me.UpdateFileName(filename)
         End If
 
         Document1.PageIndex = 0
@@ -425,10 +425,10 @@ Public Class Designer
     Private Sub UpdateFileName(ByVal filename As String)
         m_strReportFile = filename
         Dim lastSlash As Integer = filename.LastIndexOf(System.IO.Path.DirectorySeparatorChar)
-        Dim lastSlashExclude As String = filename.Substring(lastSlash + 1, filename.Length - _
+        Dim shortName As String = filename.Substring(lastSlash + 1, filename.Length - _
         (lastSlash + 1))
 
-        RaiseEvent OnUpdateFileName(lastSlashExclude)
+        RaiseEvent OnUpdateFileName(shortName)
 
     End Sub
 
