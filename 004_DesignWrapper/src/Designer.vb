@@ -528,10 +528,10 @@ Public Class Designer
 
 
     Private Sub cboZoom_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboZoom.SelectedIndexChanged
-        Dim strText As String = CStr(cboZoom.SelectedItem)
+        Dim strZoom As String = CStr(cboZoom.SelectedItem)
 
         ' Every item is a numeric string, so CDbl does not fail here.
-        Viewer1.Zoom = CDbl(strText)
+        Viewer1.Zoom = CDbl(strZoom)
         Viewer1.Preview()
 
 
