@@ -123,7 +123,7 @@ namespace GalneVia.Draw
                 subObjectAttrib = GalneVia.Util.CStringUtil.MergeAttrib(subObjectAttrib, newAttrib);
             }
 
-            int type = 7;
+            int type = CObject.POLYGON;
             int subtype = 0;
             string subObjectAttrib2 = subObjectAttrib;
             for (int i = 0; i < subObjectDataArray.Length; i++)
@@ -139,11 +139,11 @@ namespace GalneVia.Draw
                 // an open line. Any other value keeps the previous shape's type.
                 if (subtype == 0)
                 {
-                    type = 7;
+                    type = CObject.POLYGON;
                 }
                 else if (subtype == 1)
                 {
-                    type = 8;
+                    type = CObject.POLYLINE;
                 }
                 string name = "obj_" + i;
                 CObject sub_obj = new CObject(name, type, x, y, w, h, subObjectDataArray[i], "", subObjectAttrib2);

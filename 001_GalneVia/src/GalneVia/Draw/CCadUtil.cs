@@ -15,7 +15,7 @@ namespace GalneVia.Draw
             if (p == null) return;
 
             // Type 8 is drawn as an open polyline with no fill and no closing edge.
-            if (obj.Type == 8)
+            if (obj.Type == CObject.POLYLINE)
             {
                 Pen penLine = CDrawProperty.GetObjPropertyPen(obj, document.PenColor, document.PenWidth, document.PenStyle);
                 g.DrawLines(penLine, p);

@@ -78,7 +78,7 @@ namespace GalneVia.Draw
             ArrayList rowlist = new ArrayList();
             for (int i = 0; i < nrows; i++)
             {
-                row = new CObject("", 25, x, yShift, 0, 0, rows[i], rowformat, rowattrib);
+                row = new CObject("", CObject.TABLEROW, x, yShift, 0, 0, rows[i], rowformat, rowattrib);
                 m_clsDrawTableRow.UpdateObject(row, true);
                 row_w = row.W;
                 row_h = row.H;

@@ -154,7 +154,7 @@ namespace GalneVia.Draw
                 {
                     subattrib = CStringUtil.MergeAttrib(attrib, subattrib);
                 }
-                subobj = new CObject("___dummy_text", 21, 0.0, 0.0, w_cols[i], 0.0, rPart, "", subattrib); 
+                subobj = new CObject("___dummy_text", CObject.TEXT, 0.0, 0.0, w_cols[i], 0.0, rPart, "", subattrib); 
                 
                 _w = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginLeft", m_document.OP.ObjectMarginLeft);
                 _h = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginRight", m_document.OP.ObjectMarginRight);
