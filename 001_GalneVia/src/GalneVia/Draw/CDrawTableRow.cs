@@ -109,10 +109,10 @@ namespace GalneVia.Draw
             double row_h = 0.0;
             string rPart;
             string subattrib;
-            double _w;
-            double _h;
-            double _ah;
-            double _ab;
+            double ml;
+            double mr;
+            double mt;
+            double mb;
             double subh;
             double subw;
             CCell cell;
@@ -156,19 +156,19 @@ namespace GalneVia.Draw
                 }
                 subobj = new CObject("___dummy_text", CObject.TEXT, 0.0, 0.0, w_cols[i], 0.0, rPart, "", subattrib); 
                 
-                _w = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginLeft", m_document.OP.ObjectMarginLeft);
-                _h = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginRight", m_document.OP.ObjectMarginRight);
-                _ah = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginTop", m_document.OP.ObjectMarginTop);
-                _ab = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginBottom", m_document.OP.ObjectMarginBottom);
+                ml = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginLeft", m_document.OP.ObjectMarginLeft);
+                mr = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginRight", m_document.OP.ObjectMarginRight);
+                mt = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginTop", m_document.OP.ObjectMarginTop);
+                mb = CDrawProperty.GetObjPropertyDouble(subobj, "ObjectMarginBottom", m_document.OP.ObjectMarginBottom);
                 f = CFontManager.GetObjectFont(subobj, m_document);
                 linespace = CDrawProperty.GetObjPropertyDouble(obj, "LineSpace", m_document.LineSpace);
                 ccLines = new System.Collections.Specialized.StringCollection();
                 // The wrap width is the column width minus the left and right margins. For
                 // example, a 100 column with margins of 5 and 5 wraps at 90.
-                subh = CTextWrap.WrapText(subobj.Data, f, linespace, subobj.W - (_w + _h), ccLines);
+                subh = CTextWrap.WrapText(subobj.Data, f, linespace, subobj.W - (ml + mr), ccLines);
                 subobj.SetMemProperty("SubTextLineList", ccLines);
 
-                subh = subh + _ah + _ab;
+                subh = subh + mt + mb;
                 if (subh > row_h)
                 {
                     row_h = subh;
