@@ -126,7 +126,7 @@ namespace GalneVia.Draw
             {
                 pa = (CDrawTextLines.pageAdv)col.Item(i);
                 obj = pa.obj;
-                CDrawTableRows.DrawTableRows(g, obj, device, clsDrawTableRow, document, pa.startY, (double)pa.height, pa.startIndex, pa.endIndex);
+                CDrawTableRows.DrawTableRows(g, obj, device, clsDrawTableRow, document, pa.startY, pa.height, pa.startIndex, pa.endIndex);
             }
         }
 
