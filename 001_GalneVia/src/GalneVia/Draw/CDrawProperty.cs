@@ -166,19 +166,14 @@ namespace GalneVia.Draw
         // The format is RGB(x,y,z)
         public static string ColorToString(Color color)
         {
-            string pszText;
-
             // Alpha is dropped; Color.Red gives "RGB(255,0,0)".
-            pszText = "RGB(" + color.R + "," + color.G + "," + color.B + ")";
-
-            return pszText;
+            return "RGB(" + color.R + "," + color.G + "," + color.B + ")";
         }
         // Converts a rgb(r,g,b) string to color object
         public static Color RGBStringToColor(string rgb)
         {
             int[] rgbAry = StringToColor(rgb);
-            Color color = Color.FromArgb(rgbAry[0], rgbAry[1], rgbAry[2]);
-            return color;
+            return Color.FromArgb(rgbAry[0], rgbAry[1], rgbAry[2]);
         }
 
         /// <summary>

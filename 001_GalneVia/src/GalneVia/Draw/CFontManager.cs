@@ -67,10 +67,7 @@ namespace GalneVia.Draw
 			fontUnderline = CDrawProperty.GetObjPropertyBoolean(obj, "FontUnderline", document.FontUnderline);
 			fontStrikeout = CDrawProperty.GetObjPropertyBoolean(obj, "FontStrikeout", document.FontStrikeout);
 
-			Font font;
-			font = GetFont(fontName, fontSize, fontBold, fontItalic, fontUnderline, fontStrikeout);
-
-			return font;
+			return GetFont(fontName, fontSize, fontBold, fontItalic, fontUnderline, fontStrikeout);
 		}
 
 
