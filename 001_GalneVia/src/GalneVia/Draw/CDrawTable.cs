@@ -51,8 +51,6 @@ namespace GalneVia.Draw
         /// </summary>
         public void UpdateObject(CObject obj)
         {
-            string name = obj.Name;
-            int type = obj.Type;
             double x = obj.X;
             double y = obj.Y;
             string str = obj.Data;
@@ -69,8 +67,7 @@ namespace GalneVia.Draw
             string tableSepRow = m_document.OP.TableSepRow;
             string[] rows = CStringUtil.StringToStringArray(str, tableSepRow);
             int nrows = rows.Length; 
-            double yy = y;
-            double yShift = yy;
+            double yShift = y;
             double row_w = 0.0;
             double row_h = 0.0;
             double total_h = 0.0;

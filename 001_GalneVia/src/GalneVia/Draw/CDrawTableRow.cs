@@ -87,8 +87,6 @@ namespace GalneVia.Draw
             string attrib = obj.Attrib;
             double x = obj.X;
             double y = obj.Y;
-            double w = obj.W;
-            double h = obj.H;
 
             string format = obj.Format;
             string objSepCol = CDrawProperty.GetObjPropertyString(obj, "TableSepCol", m_document.OP.TableSepCol);

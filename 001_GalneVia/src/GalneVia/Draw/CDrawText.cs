@@ -99,8 +99,7 @@ namespace GalneVia.Draw
 			CFontManager.UpdateObjectFont(obj, m_document);
 			CDrawProperty.UpdateObjPropertyColor(obj, "TextColor", m_document.TextColor);
 			CDrawProperty.UpdateObjPropertyColor(obj, "PenColor", m_document.PenColor);
-			double linespace;
-			linespace = CDrawProperty.GetObjPropertyDouble(obj, "LineSpace", m_document.LineSpace);
+			CDrawProperty.GetObjPropertyDouble(obj, "LineSpace", m_document.LineSpace);
 
 		}
 

@@ -85,9 +85,7 @@ namespace GalneVia.Draw
 				imageHeight = image.Height;
 			}
 
-			double x, y, w, h;
-			x = obj.X;
-			y = obj.Y;
+			double w, h;
 			w = obj.W;
 			h = obj.H;
 			//w changed, so need to update h
