@@ -56,15 +56,15 @@ namespace GalneVia.Draw
 			}
 
 			// Add the last one the start page
-			CDrawTextLines.pageAdv papa;
-			papa = new CDrawTextLines.pageAdv();
-			papa.startIndex = startIndex;
-			papa.startY = startY;
-			papa.endIndex = linecount - 1;
-			papa.obj = obj;
+			CDrawTextLines.pageAdv lastPa;
+			lastPa = new CDrawTextLines.pageAdv();
+			lastPa.startIndex = startIndex;
+			lastPa.startY = startY;
+			lastPa.endIndex = linecount - 1;
+			lastPa.obj = obj;
 			// The final chunk is always added, even when linecount is 0, which gives endIndex -1
 			// and draws nothing.
-			AddToPage(currentPage, papa);
+			AddToPage(currentPage, lastPa);
 
 			// Update the pageCount
 			obj.SetProperty("PageCount", pageCount);
