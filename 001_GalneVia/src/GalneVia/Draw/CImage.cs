@@ -117,12 +117,12 @@ namespace GalneVia.Draw
 			// casts to Bitmap.
 			if (image != null && obj.PropertyExists("Transparent") && !IsMetafile(obj))
 			{
-				string tranparentString;
-				tranparentString = (string)obj.GetProperty("Transparent");
+				string transparentString;
+				transparentString = (string)obj.GetProperty("Transparent");
 
 				Image myImage;
 				myImage = (Image)image;
-				myImage = SetTransparent(myImage, tranparentString);
+				myImage = SetTransparent(myImage, transparentString);
 				image = myImage;
 			}
 
