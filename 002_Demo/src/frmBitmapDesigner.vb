@@ -10,7 +10,7 @@ Public Class frmBitmapDesigner
     Private WithEvents Viewer1 As SelvaNex.AceView.AceViewer
     Dim m_wallpaperObj As CObject = Nothing
 
-    Private Sub frmDesigner_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmBitmapDesigner_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MessageBox.Show("This Bitmap Designer itself is developed with AceView.")
         Cursor = System.Windows.Forms.Cursors.WaitCursor
         lstObject.Items.Add("String")
@@ -54,7 +54,7 @@ Public Class frmBitmapDesigner
         Viewer1.Preview()
     End Sub
 
-    Private Sub frmDesigner_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub frmBitmapDesigner_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         DoResize()
     End Sub
 
@@ -71,7 +71,7 @@ Public Class frmBitmapDesigner
         ' Choose is 1-based, so the 0-based list index is shifted by one. With no selection the
         ' index is 0, Choose returns Nothing, and objecttype becomes 0.
         Dim index As Double = lstObject.SelectedIndex + 1
-        ' The order here must match the order of the items added in frmDesigner_Load.
+        ' The order here must match the order of the items added in frmBitmapDesigner_Load.
         Dim objecttype As Integer = Choose(index, CObject.Types.[String], CObject.Types.Text, CObject.Types.Table, CObject.Types.Image, CObject.Types.HorzLine, CObject.Types.VertLine, CObject.Types.Rectangle, CObject.Types.Ellipse, CObject.Types.Custom)
         Designer1.StartDragDrop(objecttype)
         lstObject.Enabled = True

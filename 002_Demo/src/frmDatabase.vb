@@ -9,7 +9,7 @@ Public Class frmDatabase
         InitializeComponent()
     End Sub
 
-    Private Sub frmReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmDatabase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Cursor = Cursors.WaitCursor
         Document1 = New SelvaNex.AceView.Document
         Viewer1.SetDocument(Document1)

@@ -29,7 +29,7 @@ Public Class frmMultiPageParagraph
 
     Private WithEvents Document1 As SelvaNex.AceView.Document
 
-    Private Sub frmReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMultiPageParagraph_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Cursor = Cursors.WaitCursor
 

@@ -27,7 +27,7 @@ Public Class frmMultiPageTable
 
     Private WithEvents Document1 As SelvaNex.AceView.Document
 
-    Private Sub frmReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMultiPageTable_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Cursor = Cursors.WaitCursor
 

@@ -13,7 +13,7 @@ Public Class frmUnicode
 	Private WithEvents Document1 As SelvaNex.AceView.Document
 	Const INCH As Double = 100.0# ' 100% zoom
 
-	Private Sub frmReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+	Private Sub frmUnicode_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Me.Cursor = Cursors.WaitCursor
 
 		'create Document
