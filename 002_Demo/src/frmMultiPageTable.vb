@@ -197,7 +197,7 @@ Public Class frmMultiPageTable
         For j = 1 To Table_data.Count
             table_row_str = Table_data.Item(j)
             ' Only the measured height H is used from this object.
-            obj = doc.CalcObject(25, 0, table_row_str, tableProperties, textDefaultProperties)
+            obj = doc.CalcObject(CObject.Types.TableRow, 0, table_row_str, tableProperties, textDefaultProperties)
 
             ' Test if the table row's height is bigger than the 
             ' effective page(doc) bottom boundary

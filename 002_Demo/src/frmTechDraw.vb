@@ -225,7 +225,7 @@ Public Class frmTechDraw
         sProperty = "TableFormat=" & 200
 
         'Set object size to store header's height
-        obj = doc.CalcObject(26, 200, sText, sProperty, "")
+        obj = doc.CalcObject(CObject.Types.Table, 200, sText, sProperty, "")
         H = obj.H
 
         'Header position from the left of the paper
