@@ -98,10 +98,10 @@ Public Class frmTechDraw
         Dim j As Integer
         Dim y As Double
         Dim connH As Double
-        Dim e As SizeF
+        Dim size As SizeF
         'To calculate text height, this dummy text string is used.
-        e = doc.CalcString("dummy", "FontSize=10")
-        fTextHeight = e.Height 'text height
+        size = doc.CalcString("dummy", "FontSize=10")
+        fTextHeight = size.Height 'text height
         ' One row of the diagram is the text height plus 60 twips (about 4.17 units) above and
         ' below.
         fHkupElementHeight = fTextHeight + 2 * TP(60)
@@ -206,7 +206,7 @@ Public Class frmTechDraw
         Call DrawConnection(0, X + W / 2, Y1, X + W / 2, Y1 - H)
     End Sub
     Private Sub DrawLegend(ByVal doc As SelvaNex.AceView.Document, ByVal nPage As Integer, ByVal nTotalPage As Integer)
-        Dim y As Double
+        Dim x As Double
         Dim sProperty As String
         Dim sText As String
         Dim obj As CObject
@@ -230,12 +230,12 @@ Public Class frmTechDraw
 
         'Header position from the left of the paper
         V = conObjectMarginVert
-        y = V
+        x = V
         'Y position of the header
         Y1 = doc.EffectivePageHeight - H - V
 
         'Draw header
-        doc.DrawTable(y, Y1, sText, sProperty, "BorderOn=1")
+        doc.DrawTable(x, Y1, sText, sProperty, "BorderOn=1")
     End Sub
     Private Sub DrawBox(ByVal fPenWidth As Double, ByVal fX1 As Double, ByVal fY1 As Double, ByVal fWidth As Double, ByVal fHeight As Double)
         Document1.DrawRectangle(fX1, fY1, fWidth, fHeight, "PenWidth=" & fPenWidth)
@@ -269,11 +269,11 @@ Public Class frmTechDraw
         Dim sProp As String
         'Center object
         Dim fMargin As Double
-        Dim b As SizeF
-        b = Document1.CalcString("dummy", "")
+        Dim size As SizeF
+        size = Document1.CalcString("dummy", "")
         ' This centres the text vertically in nHeight. It measures with the default font, and if
         ' nHeight is less than the text height the margins go negative.
-        fMargin = (nHeight - b.Height) / 2
+        fMargin = (nHeight - size.Height) / 2
         sProp = "Align=" & nAlign & ";ObjectMarginTop=" & fMargin & ";ObjectMarginBottom=" & fMargin
         Document1.DrawText(nX1, nY1, nWidth, sText, sProp)
     End Sub
@@ -315,15 +315,15 @@ Public Class frmTechDraw
         'Draw the rest of devices in fixed position
 
         Dim TVBox_X1 As Integer
-        Dim TYBOX_Y1 As Integer
+        Dim TVBOX_Y1 As Integer
         Dim TVBOX_W As Integer
         Dim TVBOX_H As Integer
         TVBox_X1 = TP(720)
-        TYBOX_Y1 = TP(720)
+        TVBOX_Y1 = TP(720)
         TVBOX_W = 175
         ' Stored as an Integer, so 1.5 * nHeight is rounded.
         TVBOX_H = 1.5 * nHeight
-        Call DrawBoxText("CableBox M201", TP(20), TVBox_X1, TYBOX_Y1, TVBOX_W, TVBOX_H)
+        Call DrawBoxText("CableBox M201", TP(20), TVBox_X1, TVBOX_Y1, TVBOX_W, TVBOX_H)
 
         Dim strOtherDevices(6) As String
         strOtherDevices(1) = "Projector"
@@ -343,9 +343,9 @@ Public Class frmTechDraw
 
             ' Each device's output goes w/2 to the right, then runs vertically to the cable box's
             ' centre height, then back to the cable box's right edge.
-            Call DrawConnection(TP(20), x1 + 2 * w + conDeviceWidth + w / 2, y + 0.5 * nHeight, x1 + 2 * w + conDeviceWidth + w / 2, TYBOX_Y1 + TVBOX_H / 2)
+            Call DrawConnection(TP(20), x1 + 2 * w + conDeviceWidth + w / 2, y + 0.5 * nHeight, x1 + 2 * w + conDeviceWidth + w / 2, TVBOX_Y1 + TVBOX_H / 2)
 
-            Call DrawConnection(TP(20), TVBox_X1 + TVBOX_W, TYBOX_Y1 + TVBOX_H / 2, x1 + 2 * w + conDeviceWidth + w / 2, TYBOX_Y1 + TVBOX_H / 2)
+            Call DrawConnection(TP(20), TVBox_X1 + TVBOX_W, TVBOX_Y1 + TVBOX_H / 2, x1 + 2 * w + conDeviceWidth + w / 2, TVBOX_Y1 + TVBOX_H / 2)
 
         Next
         'Draw VCR connections
@@ -370,8 +370,8 @@ Public Class frmTechDraw
             Call DrawArrow(x1 - w, y + 0.5 * nHeight, 1)
             Call DrawConnection(TP(20), x1 + 2 * w + conDeviceWidth, y + 0.5 * nHeight, x1 + 2 * w + conDeviceWidth + w / 2, y + 0.5 * nHeight)
             Call DrawArrow(x1 + 2 * w + conDeviceWidth, y + 0.5 * nHeight, 1)
-            Call DrawConnection(TP(20), x1 + 2 * w + conDeviceWidth + w / 2, y + 0.5 * nHeight, x1 + 2 * w + conDeviceWidth + w / 2, TYBOX_Y1 + TVBOX_H / 2)
-            Call DrawConnection(TP(20), TVBox_X1 + TVBOX_W, TYBOX_Y1 + TVBOX_H / 2, x1 + 2 * w + conDeviceWidth + w / 2, TYBOX_Y1 + TVBOX_H / 2)
+            Call DrawConnection(TP(20), x1 + 2 * w + conDeviceWidth + w / 2, y + 0.5 * nHeight, x1 + 2 * w + conDeviceWidth + w / 2, TVBOX_Y1 + TVBOX_H / 2)
+            Call DrawConnection(TP(20), TVBox_X1 + TVBOX_W, TVBOX_Y1 + TVBOX_H / 2, x1 + 2 * w + conDeviceWidth + w / 2, TVBOX_Y1 + TVBOX_H / 2)
         Next
     End Sub
     Private Sub DrawBoxText(ByVal sText As String, ByVal nPenWidth As Double, ByVal nX1 As Double, ByVal nY1 As Double, ByVal nWidth As Double, ByVal nHeight As Double)
