@@ -118,7 +118,7 @@ Public Class frmTechDraw
         ''---------------------------------------------
         ' Draw Video/Audio connections 
         '----------------------------------------------
-        Call DrawBox(1.3888888888888888, AVX1, AVY1, AVY1, 800)
+        Call DrawBox(TP(20), AVX1, AVY1, AVY1, 800)
         Call DrawLabel("Receiver G103", AVX1, AVY1, AVY1, 1, 1, 0, 0)
 
         'Draw "Video Inputs" label
