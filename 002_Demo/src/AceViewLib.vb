@@ -23,9 +23,9 @@ Public Class AceViewLib
         DoDrawHeader(doc, y, strHeader, attrib)
     End Sub
 
-    Public Shared Sub DrawFooter(ByVal doc As Document, ByVal strHeader As String, ByVal attrib As String, Optional ByVal offsetY As Double = 0)
+    Public Shared Sub DrawFooter(ByVal doc As Document, ByVal strFooter As String, ByVal attrib As String, Optional ByVal offsetY As Double = 0)
         Dim y As Double = doc.EffectivePageHeight + offsetY
-        DoDrawHeader(doc, y, strHeader, attrib)
+        DoDrawHeader(doc, y, strFooter, attrib)
     End Sub
 
     Private Shared Sub DoDrawHeader(ByVal doc As Document, ByVal y As Double, ByVal strHeader As String, ByVal attrib As String)

@@ -40,10 +40,10 @@ Public Class frmDatabase
         'draw pages
         '------------------------------------
         Dim y As Double
-        Dim y1 As Double
+        Dim colWidth As Double
         Dim o As SelvaNex.AceView.CObject
 
-        y1 = INCH
+        colWidth = INCH
 
         '------------------------
         'select page1
@@ -61,9 +61,9 @@ Public Class frmDatabase
         Dim strFormat As String
         ' Column widths for the three fields; with INCH = 100 this gives "100|120|100".
         strFormat = "" & _
-                y1 * 1 & _
-                "|" & y1 * 1.2 & _
-                "|" & y1 * 1
+                colWidth * 1 & _
+                "|" & colWidth * 1.2 & _
+                "|" & colWidth * 1
 
         ' Collection is 1-based, so item 1 is the first table row; it is drawn alone as the yellow
         ' header.

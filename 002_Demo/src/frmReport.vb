@@ -118,7 +118,7 @@ Public Class frmReport
         Document1.DrawLine(200, dY, 200, dY + 400, "PenWidth=3")
 
         ' The top rule's height, reused below so the right column starts level with the left one.
-        Dim tmpY As Double = dY
+        Dim topRuleY As Double = dY
         dY += 0.5 * textHeight
         obj = Document1.DrawString(dX, dY, "TAF", "FontSize=40")
         dY += 1.0 * obj.H
@@ -148,7 +148,7 @@ Public Class frmReport
 
         h = dY + obj.H
         ' Returns to the top rule for the right column, right of the vertical divider at x = 200.
-        dY = tmpY + 10
+        dY = topRuleY + 10
 
         obj = Document1.DrawString(2.2 * INCH, dY, "VISUAL PROGRAMMING", "FontSize=30;FontBold=1")
         dY += obj.H
