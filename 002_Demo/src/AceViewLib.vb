@@ -36,7 +36,6 @@ Public Class AceViewLib
         Dim attrib1, text1 As String
         Dim x As Double
 
-        attrib1 = attrib
         x = 0
         attrib1 = attrib & ";Align=0"
         text1 = arr(0)

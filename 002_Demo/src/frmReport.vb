@@ -143,10 +143,8 @@ Public Class frmReport
 
         dY = y1 + 120
 
-        Dim h As Double
         obj = Document1.DrawText(dX, dY, 200, s, "FontSize=7;LineSpace=1")
 
-        h = dY + obj.H
         ' Returns to the top rule for the right column, right of the vertical divider at x = 200.
         dY = topRuleY + 10
 
@@ -316,7 +314,6 @@ Public Class frmReport
             ByVal TickSpaceY As Double, ByVal cTickX As Collection, ByVal cTickY As Collection, ByVal cValue As Collection, _
             ByVal cLabel As Collection, ByVal textHeight As Double)
 
-        Dim cDoubleValue As New Collection
         Dim i As Integer
         ' One more row spacing than there are categories, so the last bar, centred on row Count,
         ' keeps half a gap below it; 6 regions give 7 spacings.
