@@ -231,7 +231,7 @@ Public Class frmBitmapDesigner
         bmp.Dispose()
         ' The wallpaper is kept only in m_wallpaperObj, not in the document, so it cannot be
         ' selected or moved. DrawPageBegin paints it under every page instead.
-        document1.RemoveObject(m_wallpaperObj.Name)
+        Document1.RemoveObject(m_wallpaperObj.Name)
 
         Document1.StorePage()
         Viewer1.Preview()
@@ -240,17 +240,17 @@ Public Class frmBitmapDesigner
     Private Sub AddWallpaperObject()
         ' Both checks are needed. With no background chosen there is nothing to add, and an object
         ' already named Wallpaper must not be added a second time.
-        If Not document1.ObjectExists(NAM_Wallpaper) And Not m_wallpaperObj Is Nothing Then
+        If Not Document1.ObjectExists(NAM_Wallpaper) And Not m_wallpaperObj Is Nothing Then
             m_wallpaperObj.Name = NAM_Wallpaper
-            document1.AddObject(m_wallpaperObj)
+            Document1.AddObject(m_wallpaperObj)
             ' Sent to back so that a saved file stacks the wallpaper beneath every other object.
             Designer1.Viewer.SendToBack(NAM_Wallpaper)
         End If
     End Sub
 
     Private Sub RemoveWallpaperObject()
-        If document1.ObjectExists(NAM_Wallpaper) Then
-            document1.RemoveObject(NAM_Wallpaper)
+        If Document1.ObjectExists(NAM_Wallpaper) Then
+            Document1.RemoveObject(NAM_Wallpaper)
         End If
     End Sub
 
