@@ -68,7 +68,7 @@ namespace GalneVia.View
 			double length = y / document.Unit;
 			Graphics g = Graphics.FromImage(bmp);
 			DrawRuler(g, document, h, length, inchUnitRuler, false);
-			FillBorder(g, HEIGHT -BORDER_WIDTH,  0, BORDER_WIDTH, h);
+			FillBorder(g, WIDTH -BORDER_WIDTH,  0, BORDER_WIDTH, h);
 			g.Dispose();
 			return bmp;
 		}
