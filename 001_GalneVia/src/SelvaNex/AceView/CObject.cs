@@ -110,18 +110,18 @@ namespace SelvaNex.AceView
     /// </summary>
     internal CObject Clone()
     {
-      CObject obj2 = new CObject();
-      obj2.Name = Name;
-      obj2.Type = Type;
-      obj2.X = X;
-      obj2.Y = Y;
-      obj2.W = W;
-      obj2.H = H;
-      obj2.Data = Data;
-      obj2.Format = Format;
-      obj2.Attrib = Attrib;
-      obj2.m_om = this.m_om.Clone();
-      return obj2;
+      CObject copy = new CObject();
+      copy.Name = Name;
+      copy.Type = Type;
+      copy.X = X;
+      copy.Y = Y;
+      copy.W = W;
+      copy.H = H;
+      copy.Data = Data;
+      copy.Format = Format;
+      copy.Attrib = Attrib;
+      copy.m_om = this.m_om.Clone();
+      return copy;
     }
 		/// <summary>
 		/// The copy gets an empty property store; Attrib is copied but not parsed, so properties
@@ -131,18 +131,18 @@ namespace SelvaNex.AceView
 		// Create a new shallow-copy of the current object.
 		// This object is for temporary draw use only.
     {
-      CObject obj2 = new CObject();
-      obj2.Name = Name;
-      obj2.Type = Type;
-      obj2.X = X;
-      obj2.Y = Y;
-      obj2.W = W;
-      obj2.H = H;
-      obj2.Data = Data;
-      obj2.Format = Format;
-      obj2.Attrib = Attrib;
-      obj2.NewAttribOM();
-      return obj2;
+      CObject copy = new CObject();
+      copy.Name = Name;
+      copy.Type = Type;
+      copy.X = X;
+      copy.Y = Y;
+      copy.W = W;
+      copy.H = H;
+      copy.Data = Data;
+      copy.Format = Format;
+      copy.Attrib = Attrib;
+      copy.NewAttribOM();
+      return copy;
     }
     /// <summary>
     /// Bottom edge, for example Y 10 and H 5 give 15.

@@ -48,11 +48,11 @@ namespace SelvaNex.AceView
 
     internal CPage Clone()
     {
-      CPage page2 = new CPage();
-			page2.m_attrib = m_attrib;
-      page2.m_om = m_om.Clone();
-      page2.m_omObjectList = m_omObjectList.Clone();
-      return page2;
+      CPage copy = new CPage();
+			copy.m_attrib = m_attrib;
+      copy.m_om = m_om.Clone();
+      copy.m_omObjectList = m_omObjectList.Clone();
+      return copy;
     }
 
     internal GalneVia.OM.CObjectMaster omObjectList
