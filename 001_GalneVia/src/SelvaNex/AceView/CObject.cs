@@ -161,10 +161,9 @@ namespace SelvaNex.AceView
     /// </summary>
     internal void UpdateAttrib()
     {
-			string a = Attrib;
 			m_om.RemoveSection( "namObject", "secProp" );
       GalneVia.Doc.DocUtil.OMAddKeywords( m_om, "namObject", "secProp",
-			                                                    a, ";", "=" );
+			                                                    Attrib, ";", "=" );
     }
 		
     public bool PropertyExists( string key )

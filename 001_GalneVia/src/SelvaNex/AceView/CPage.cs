@@ -117,8 +117,7 @@ namespace SelvaNex.AceView
       f = GalneVia.Doc.CCD.ReplaceTokens( f );
       a = GalneVia.Doc.CCD.ReplaceTokens( a );
 		
-			CObject obj = new CObject( n, t, x, y, w, h, d, f, a );
-      return obj;
+			return new CObject( n, t, x, y, w, h, d, f, a );
     }
     
     /// <summary>
