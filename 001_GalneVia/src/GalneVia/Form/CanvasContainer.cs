@@ -182,7 +182,7 @@ namespace GalneVia.Form
 			set 
 			{ 
 				m_ambientColor = value;
-				this.BackColor = (Color)value;
+				this.BackColor = value;
 				picCorner.BackColor = Color.LightGray;
 			}
 
@@ -568,14 +568,10 @@ namespace GalneVia.Form
 				m_cursorPosX = x;
 				m_cursorPosY = y;
 
-				int ptX, ptY;
-				ptX = deltaX;
-				ptY = deltaY;
-
 				// Screen delta is added to the bar positions directly, so the page follows the
 				// mouse one pixel per bar unit.
-				UpdateScrollPos(m_hCurrentPos  + ptX, 
-					m_vCurrentPos + ptY);
+				UpdateScrollPos(m_hCurrentPos  + deltaX, 
+					m_vCurrentPos + deltaY);
 			}
 		}
 
