@@ -36,8 +36,8 @@ namespace GalneVia.Form
 		private int m_cursorPosY = 0;
 		private bool m_mouseScroll = true;
 
-		private int m_ambientMarginHorz = 40;
-		private int m_ambientMarginVert = 40;
+		private int m_ambientMarginHorz = VC.AMBIENTMARGIN_HORZ;
+		private int m_ambientMarginVert = VC.AMBIENTMARGIN_VERT;
 
 		private Color m_ambientColor = Color.DarkGray;
 
@@ -51,9 +51,9 @@ namespace GalneVia.Form
 
 			this.BackColor = m_ambientColor;
 
-			picHorzRuler.Height = 16;
+			picHorzRuler.Height = VC.RULER_WIDTH;
 			picHorzRuler.Top = 0;
-			picVertRuler.Width = 16;
+			picVertRuler.Width = VC.RULER_WIDTH;
 			picVertRuler.Left = 0;
 		}
 
@@ -410,8 +410,8 @@ namespace GalneVia.Form
 			
 			GetChildWndScrollRange(out dx, out dy);
 			
-			int cntrBarHeight = 16;
-			int cntrBarWidth = 16;
+			int cntrBarHeight = VC.SCROLLBAR_WIDTH;
+			int cntrBarWidth = VC.SCROLLBAR_WIDTH;
 			
 			hscBar.Visible = (dx > 0) ? true : false;
 			vscBar.Visible = (dy > 0) ? true : false;
@@ -424,18 +424,18 @@ namespace GalneVia.Form
 			hscBar.Left = 0;
 			// Bars are always 16 pixels thick; the length of each one shrinks by 16 only when the
 			// other bar is shown, leaving room for the corner box.
-			hscBar.Top = Height - 16;
+			hscBar.Top = Height - VC.SCROLLBAR_WIDTH;
 			hscBar.Width = Width - cntrBarHeight;
 
-			vscBar.Left = Width - 16;
+			vscBar.Left = Width - VC.SCROLLBAR_WIDTH;
 			vscBar.Top = 0;
 			vscBar.Height = Height - cntrBarWidth;
 
 			picCorner.Visible = (dx > 0 && dy > 0) ? true : false;
-			picCorner.Left = Width - 16;
-			picCorner.Top =  Height - 16;
-			picCorner.Width = 16;
-			picCorner.Height = 16;
+			picCorner.Left = Width - VC.SCROLLBAR_WIDTH;
+			picCorner.Top =  Height - VC.SCROLLBAR_WIDTH;
+			picCorner.Width = VC.SCROLLBAR_WIDTH;
+			picCorner.Height = VC.SCROLLBAR_WIDTH;
 
 			// Update scroll pos.
 			UpdateScrollPos(hscBar.Value, vscBar.Value);

@@ -24,7 +24,7 @@ namespace SelvaNex.AceView
 		private bool m_toolbarVisible = false;
 		private double m_zoom = 100;
 		private bool m_objectEdit = false;
-        private int m_screenResolution = 96; //96dpi
+        private int m_screenResolution = GalneVia.View.VC.SCREEN_RESOLUTION; //96dpi
 
 		private System.ComponentModel.Container components = null;
 
@@ -57,7 +57,7 @@ namespace SelvaNex.AceView
 			int x = 0;
 			int y = 0;
 			int width = this.Width;
-			int height = 22;
+			int height = GalneVia.View.VC.TOOLBAR_HEIGHT;
             m_toolbar.Location = new System.Drawing.Point(x, y);
             m_toolbar.Size = new System.Drawing.Size(width, height);
 			m_toolbar.Visible = m_toolbarVisible;
@@ -270,7 +270,7 @@ namespace SelvaNex.AceView
             m_toolbar.Visible = m_toolbarVisible;
             int toolbarHeight;
             if (m_toolbarVisible)
-                toolbarHeight = 22;
+                toolbarHeight = GalneVia.View.VC.TOOLBAR_HEIGHT;
             else
                 toolbarHeight = 0;
 

@@ -37,7 +37,7 @@ namespace SelvaNex.AceView
 		public double MarginBottom = 50;
 		public int Orientation = 0;
 		public bool PixelMode = false;
-		public int ScreenUnit = 96;
+		public int ScreenUnit = GalneVia.View.VC.SCREEN_RESOLUTION;
 		public string Tag = "";
 		public double ScaleX = 1;
 		public double ScaleY = 1;
