@@ -502,7 +502,7 @@ namespace SelvaNex.AceView
 		/// </summary>
 		public double CalcZoom( int pageScreenWidth, int orientation )
 		{
-			double w = ( orientation == 1 ) ? PageHeight : PageWidth;
+			double w = ( orientation == (int)PageOrientationEnum.Landscape ) ? PageHeight : PageWidth;
 			return 100.0 * pageScreenWidth / ( w * GetScreenScale( 100 ) );
 		}
 		#endregion
