@@ -410,26 +410,26 @@ namespace GalneVia.Form
 			
 			GetChildWndScrollRange(out dx, out dy);
 			
-			int cntrBarHeight = VC.SCROLLBAR_WIDTH;
-			int cntrBarWidth = VC.SCROLLBAR_WIDTH;
+			int vscBarWidth = VC.SCROLLBAR_WIDTH;
+			int hscBarHeight = VC.SCROLLBAR_WIDTH;
 			
 			hscBar.Visible = (dx > 0) ? true : false;
 			vscBar.Visible = (dy > 0) ? true : false;
 
 			if(dx <= 0)
-				cntrBarWidth = 0;
+				hscBarHeight = 0;
 			if(dy <= 0)
-				cntrBarHeight = 0;
+				vscBarWidth = 0;
 
 			hscBar.Left = 0;
 			// Bars are always 16 pixels thick; the length of each one shrinks by 16 only when the
 			// other bar is shown, leaving room for the corner box.
 			hscBar.Top = Height - VC.SCROLLBAR_WIDTH;
-			hscBar.Width = Width - cntrBarHeight;
+			hscBar.Width = Width - vscBarWidth;
 
 			vscBar.Left = Width - VC.SCROLLBAR_WIDTH;
 			vscBar.Top = 0;
-			vscBar.Height = Height - cntrBarWidth;
+			vscBar.Height = Height - hscBarHeight;
 
 			picCorner.Visible = (dx > 0 && dy > 0) ? true : false;
 			picCorner.Left = Width - VC.SCROLLBAR_WIDTH;
