@@ -463,7 +463,7 @@ namespace GalneVia.Form
 		private void UpdateScrollPos(int hPos, int vPos)
 		{
 			int dx, dy;
-			int x, y, w, h, left, top;
+			int hMin, vMin, hMax, vMax, left, top;
 
 			GetChildWndScrollRange(out dx, out dy);
 
@@ -483,34 +483,34 @@ namespace GalneVia.Form
 			else
 				tpage = amargVert - dy;
 
-			x = hscBar.Minimum;
-			w = hscBar.Maximum;
-			y = vscBar.Minimum;
-			h = vscBar.Maximum;
+			hMin = hscBar.Minimum;
+			hMax = hscBar.Maximum;
+			vMin = vscBar.Minimum;
+			vMax = vscBar.Maximum;
 
-			if(hPos <= x)
-				hPos = x;
+			if(hPos <= hMin)
+				hPos = hMin;
 
-			if(hPos >= w)
-				hPos = w;
+			if(hPos >= hMax)
+				hPos = hMax;
 
-			if(vPos <= y)
-				vPos = y;
+			if(vPos <= vMin)
+				vPos = vMin;
 
-			if(vPos >= h)
-				vPos = h;
+			if(vPos >= vMax)
+				vPos = vMax;
 
 			float realh, scrollh, realw, scroll;
-			scrollh = vPos - y;
-			realh = h - y;
+			scrollh = vPos - vMin;
+			realh = vMax - vMin;
 
 			// Positions within the last fifth of the bar range snap to the full range, so the far
 			// edge of the page is reached before the thumb hits Maximum.
 			if(scrollh >= 0.8 * realh)
 				scrollh = realh;
 
-			scroll = hPos - x;
-			realw = w - x;
+			scroll = hPos - hMin;
+			realw = hMax - hMin;
 
 			if(scroll >= 0.8 * realw)
 				scroll = realw;
