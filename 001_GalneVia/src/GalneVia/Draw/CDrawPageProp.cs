@@ -23,7 +23,7 @@ namespace GalneVia.Draw
         {
             width = DocUtil.GetAttribDouble2(pageAttrib, "PageWidth", m_document.PageWidth);
             height = DocUtil.GetAttribDouble2(pageAttrib, "PageHeight", m_document.PageHeight);
-            if (DocUtil.GetAttribInt2(pageAttrib, "Orientation", m_document.Orientation) == 1)
+            if (DocUtil.GetAttribInt2(pageAttrib, "Orientation", m_document.Orientation) == (int)PageOrientationEnum.Landscape)
             {
                 double tmp = width;
                 width = height;

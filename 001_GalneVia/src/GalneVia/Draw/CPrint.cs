@@ -59,7 +59,7 @@ namespace GalneVia.Draw
         private void pd_PrintPage(object sender, PrintPageEventArgs e)
         {
             // Orientation 1 means landscape; any other value prints portrait.
-            e.PageSettings.Landscape = m_document.Orientation == 1;
+            e.PageSettings.Landscape = m_document.Orientation == (int)PageOrientationEnum.Landscape;
             PrintPage(e.Graphics, m_currentPageIndex, false, 0.0, 0.0);
             m_currentPageIndex++;
             // Printing stops after the page at m_toPageIndex; with from 2 and to 4, pages 2, 3 and
