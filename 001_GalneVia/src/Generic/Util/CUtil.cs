@@ -661,7 +661,7 @@ namespace Generic.Util
            if( attrib.Length == 0)
               return val;
 
-           string str2 = "";
+           string start = "";
        
            // The appended token2 ends the last value, so "x=5" still yields "5".
            attrib += token2;
@@ -677,8 +677,8 @@ namespace Generic.Util
                // The remaining text must be longer than token1, so a prop found at the very end
                // never matches.
                if(attrib.Length > token1.Length) {
-                  str2 = attrib.Substring(0, token1.Length);
-                  if(str2.CompareTo(token1) == 0) {
+                  start = attrib.Substring(0, token1.Length);
+                  if(start.CompareTo(token1) == 0) {
                       break;
                   }
                }
