@@ -33,23 +33,23 @@ Public Class AceViewLib
         ' arr(1) or arr(2) throws, and any extra parts are ignored.
         Dim arr() As String = strHeader.Split("|"c)
 
-        Dim attrib1, text1 As String
+        Dim partAttrib, part As String
         Dim x As Double
 
         x = 0
-        attrib1 = attrib & ";Align=0"
-        text1 = arr(0)
-        If text1 <> "" Then doc.DrawString(x, y, text1, attrib1)
+        partAttrib = attrib & ";Align=0"
+        part = arr(0)
+        If part <> "" Then doc.DrawString(x, y, part, partAttrib)
 
         x = doc.EffectivePageWidth / 2
-        attrib1 = attrib & ";Align=1"
-        text1 = arr(1)
-        If text1 <> "" Then doc.DrawString(x, y, text1, attrib1)
+        partAttrib = attrib & ";Align=1"
+        part = arr(1)
+        If part <> "" Then doc.DrawString(x, y, part, partAttrib)
 
         x = doc.EffectivePageWidth
-        attrib1 = attrib & ";Align=2"
-        text1 = arr(2)
-        If text1 <> "" Then doc.DrawString(x, y, text1, attrib1)
+        partAttrib = attrib & ";Align=2"
+        part = arr(2)
+        If part <> "" Then doc.DrawString(x, y, part, partAttrib)
     End Sub
 
 
